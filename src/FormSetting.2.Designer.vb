@@ -1,0 +1,49 @@
+Partial Class FormSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabControlAlgo As System.Windows.Forms.TabControl
+    Friend WithEvents ButtonCancel As System.Windows.Forms.Button
+    Friend WithEvents ButtonDefault As System.Windows.Forms.Button
+    Friend WithEvents ButtonOk As System.Windows.Forms.Button
+    Friend WithEvents TabPageAbout As System.Windows.Forms.TabPage
+    Friend WithEvents LabelAbout As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxAbout As System.Windows.Forms.GroupBox
+    Friend WithEvents txtAbout As System.Windows.Forms.RichTextBox
+    Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents TabPageSetting As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBoxSetPartAttr As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelSetUserSlcAddrStart As System.Windows.Forms.Label
+    Friend WithEvents cmbSetEcsd167 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkSetEcsd140 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSetEcsd167 As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSetExtCSD As Label
+    Friend WithEvents GroupBoxSetExtCsd As GroupBox
+    Friend WithEvents cmbSetEcsd178 As ComboBox
+    Friend WithEvents cmbSetEcsd177 As ComboBox
+    Friend WithEvents cmbSetEcsd173 As ComboBox
+    Friend WithEvents cmbSetEcsd179 As ComboBox
+    Friend WithEvents chkSetEcsd173 As CheckBox
+    Friend WithEvents chkSetEcsd178 As CheckBox
+    Friend WithEvents chkSetEcsd177 As CheckBox
+    Friend WithEvents chkSetEcsd179 As CheckBox
+    Friend WithEvents cmbSetEcsd162 As ComboBox
+    Friend WithEvents cmbSetEcsd171 As ComboBox
+    Friend WithEvents chkSetEcsd162 As CheckBox
+    Friend WithEvents chkSetEcsd171 As CheckBox
+    Friend WithEvents cmbSetEcsd140 As ComboBox
+    Friend WithEvents cmbSetEcsd137 As ComboBox
+    Friend WithEvents cmbSetEcsd138 As ComboBox
+    Friend WithEvents cmbSetEcsd139 As ComboBox
+    Friend WithEvents ComboBoxSetRpmbSizeValue As ComboBox
+    Friend WithEvents ComboBoxSetBootSizeValue As ComboBox
+    Friend WithEvents LabelSetRpmbSizeValue As Label
+    Friend WithEvents LabelSetBootSizeValue As Label
+    Friend WithEvents CheckBoxSetBootSize As CheckBox
+    Friend WithEvents cmbSetEcsd136 As ComboBox
+    Friend WithEvents chkSetEcsd155 As CheckBox
+    Friend WithEvents cmbSetEcsd163 As ComboBox
+    Friend WithEvents cmbSetEcsd169 As ComboBox
+    Friend WithEvents chkSetEcsd163 As CheckBox
+    Friend WithEvents chkSetEcsd169 As CheckBox
+End Class

@@ -1,0 +1,54 @@
+Partial Class FormSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TabPageAuto As System.Windows.Forms.TabPage
+    Friend WithEvents LabelMass As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxOption As System.Windows.Forms.GroupBox
+    Friend WithEvents ComboBoxStopVerValue192 As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxStopById As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxStopBySize As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxStopIdm As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxStopByVer As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelStopIdm As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxStopIdv As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelStopIdv As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxArea As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBoxAreaExtcsd As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxAreaBoot2 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxAreaBoot1 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxAreaUser As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBoxFlow As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBoxCheckId As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxProgram As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxEraseBlank As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxErase As System.Windows.Forms.CheckBox
+    Friend WithEvents RadioButtonUserAreaAll As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonSizeUser As System.Windows.Forms.RadioButton
+    Friend WithEvents TextBoxSizeUserMB As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxSizeUserSector As System.Windows.Forms.TextBox
+    Friend WithEvents LabelSizeUserSector As System.Windows.Forms.Label
+    Friend WithEvents LabelAutoAreaRange As System.Windows.Forms.Label
+    Friend WithEvents CheckBoxEraseLastBlank As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxEraseLast As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxEraseLastTimes As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxEraseTimes As System.Windows.Forms.ComboBox
+    Friend WithEvents RadioButtonNormal As System.Windows.Forms.RadioButton
+    Friend WithEvents ComboBoxEraseLastBlankSize As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxEraseBlankSize As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBoxProgramMode As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioButtonCopyCard As System.Windows.Forms.RadioButton
+    Friend WithEvents LabelAutoAdNo As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxAdNo As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxProNo As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelAutoProNo As System.Windows.Forms.Label
+    Friend WithEvents RadioButtonCopyMaster As System.Windows.Forms.RadioButton
+    Friend WithEvents LabelSizeUserMB As System.Windows.Forms.Label
+    Friend WithEvents cmbSetEcsd62 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkSetEcsd62 As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxStopByBootSizeValue As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxStopByBootSize As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelProgramSpeed As System.Windows.Forms.Panel
+    Friend WithEvents RadioButtonSpeedNormal As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonSpeedHigh As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBoxStopByOtp As System.Windows.Forms.GroupBox
+End Class

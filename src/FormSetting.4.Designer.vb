@@ -1,0 +1,52 @@
+Partial Class FormSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkStopEcsd162 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbStopEcsd162Value As System.Windows.Forms.ComboBox
+    Friend WithEvents chkStopEcsd155 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbStopEcsd155Value As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbStopEcsd171Value As System.Windows.Forms.ComboBox
+    Friend WithEvents chkStopEcsd171 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxProgramDataZero As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxStopIdr As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelStopIdr As System.Windows.Forms.Label
+    Friend WithEvents cmbStopEcsd173Value As System.Windows.Forms.ComboBox
+    Friend WithEvents chkStopEcsd173 As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxProgramDataZeroSize As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbStopEcsd267 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkStopEcsd267 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxVerify As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbStopEcsd54 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbStopEcsd246 As System.Windows.Forms.ComboBox
+    Friend WithEvents chkStopEcsd54 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkStopEcsd246 As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxStopBySpeedValue As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxStopBySpeed As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBoxBlankSize As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxBlank As System.Windows.Forms.CheckBox
+    Friend WithEvents RadioButtonBlankErase As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonBlankStop As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBoxNotDownload As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxEnableCache As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxTLC As System.Windows.Forms.CheckBox
+    Friend WithEvents RadioButtonSpeedUltra As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBoxMLC As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelVerifyFastFull As System.Windows.Forms.Panel
+    Friend WithEvents RadioButtonVerifyFast As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonVerifyFull As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBoxForcedErase As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxSecureErase As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtonReProgramSetting As System.Windows.Forms.Button
+    Friend WithEvents CheckBoxProgramCRC As System.Windows.Forms.CheckBox
+    Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
+    Friend WithEvents PanelCheckId As System.Windows.Forms.Panel
+    Friend WithEvents PanelBlank As System.Windows.Forms.Panel
+    Friend WithEvents PanelErase As System.Windows.Forms.Panel
+    Friend WithEvents PanelProgram As System.Windows.Forms.Panel
+    Friend WithEvents PanelVerify As System.Windows.Forms.Panel
+    Friend WithEvents PanelEraseLast As System.Windows.Forms.Panel
+    Friend WithEvents PanelProgramMode As System.Windows.Forms.Panel
+    Friend WithEvents ComboBoxStopByRpmbSizeValue As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxStopByRpmbSize As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxCheckIdOneByOne As CheckBox
+End Class
