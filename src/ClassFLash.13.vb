@@ -8,7 +8,6 @@ Partial Friend Class ClassFlash
 #Region "API函数"
 #End Region 'API函数
 
-    Private Const cBlockSizeCopyHs As Integer = 16777216
 
 
     ''' <summary>

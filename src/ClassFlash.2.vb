@@ -3,11 +3,6 @@ Imports UP2013Module
 
 Partial Friend Class ClassFlash
     ''' <summary>
-    ''' 16 MiB is 16,777,216 bytes and 30 MiB is 31,457,280 bytes per copy block.
-    ''' </summary>
-    Const cBlockSizeCopyHs As Integer = 16 * 1024 * 1024
-    Const cBlockSizeCopyUs As Integer = 30 * 1024 * 1024
-    ''' <summary>
     ''' Waits for contact on every socket in Report2.Md, plus the master socket when
     ''' checkTouchMaster is set. Returns True to go on, and False on cancel or DLL error. touchok
     ''' receives the last contact bits.

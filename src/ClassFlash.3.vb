@@ -10,18 +10,6 @@ Imports UP2013Module.ModuleDLL.gCopyCode
 
 Partial Friend Class ClassFlash
 
-    ''' <summary>
-    ''' 16 MiB per copy block. It is used whenever the adapter is not CardUs or the speed setting is
-    ''' below 2.
-    ''' </summary>
-    Private Const cBlockSizeCopyHs As Integer = 16 * 1024 * 1024
-    ''' <summary>
-    ''' Multiplication binds before integer division, so this is 62914560 \ 2 = 31457280 bytes (30
-    ''' MiB). Blank and erase always use it. Program and verify use it only when Dll.CardUs is set
-    ''' and the speed setting is 2 or more.
-    ''' </summary>
-    Private Const cBlockSizeCopyUs As Integer = 60 * 1024 * 1024 \ 2
-
     Friend Sub ScanMaster()
         mCancel = False
         Dll.Cancel = False

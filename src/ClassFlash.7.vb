@@ -11,7 +11,6 @@ Imports System.Threading
 
 Partial Class ClassFlash
 
-    Private Const cBlockSizeCopyHs = 16777216 '2048 * 8 * 1024
 
 
     ' EMMC一组操作命令

@@ -30,7 +30,7 @@ Partial Friend Class ClassFlash
     Private mIdm(8) As String
     Private mIdv(8) As String
     Private mPsn(8) As String
-    Private _extCsd(4095) As Byte
+    Private _extCsd(4607) As Byte
     Private mCSD(8) As String
     Private mCID(8) As String
     Private mCidOld(8) As String

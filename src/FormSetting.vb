@@ -8,11 +8,6 @@ Partial Public Class FormSetting
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    ''' <summary>
-    ''' RaiseEvent does nothing when there are no subscribers, so the form works with no listener.
-    ''' Any handler must match the ReportAppEventHandler signature.
-    ''' </summary>
-    Public Event ReportAppEvent As ReportAppEventHandler
 
     Private mDev As gDeviceStructure
     Private mMaster As Boolean
@@ -49,7 +44,7 @@ Partial Public Class FormSetting
     ''' </summary>
     Private mCheckAppRmi As Integer
 
-    Private frmMsg As FormMsgBox
+    Private frmMsg As New FormMsgBox
     ''' <summary>
     ''' This starts at 0, which is itself a valid ComboBox index, not the -1 that ComboBox uses for
     ''' "no selection". A zero here cannot tell "first item" apart from "never set".

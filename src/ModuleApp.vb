@@ -32,6 +32,11 @@ Module ModuleApp
         CopyCard
         CopyMaster
         ScanChipToCard
+        Fast
+        ''' <summary>
+        ''' No copy source in socket 9: the same value as Normal.
+        ''' </summary>
+        NULL = Normal
     End Enum
 
 #End Region

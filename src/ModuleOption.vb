@@ -19,6 +19,7 @@ Module ModuleOption
         ProTeltaFen = 7
         ProCaldato = 9
         ProDravelix
+        GaldetraAoc
 
     End Enum
 
