@@ -266,12 +266,12 @@ Partial Public Class FormSetting
     '**********************************************************************
     '设置窗口触发事件
     '**********************************************************************
-    Private Sub FormSetting_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormSetting_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' The close reason is cleared on every activation, so closing without a button press is
         ' reported as [X].
         mFormCloseType = ""
     End Sub
-    Private Sub FormSetting_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormSetting_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         Dim tRep As String = Lang("关闭窗口", "Closed window") & " [" & Me.Text & "] "
 
         If mFormCloseType = "Ok" Then

@@ -13,7 +13,7 @@ Partial Public Class FormSetting
   ''' controls are filled. It is cleared at the end of FormSetting_Shown, not at the end of this
   ''' method.
   ''' </summary>
-  Private Sub FormSetting_Load(sender As Object, e As EventArgs)
+  Private Sub FormSetting_Load(sender As Object, e As EventArgs) Handles Me.Load
     mBusy = True
 
     InitReport() '增加初始化,每次刷新重新连接设备时都要先初始化
@@ -398,7 +398,7 @@ Partial Public Class FormSetting
 
   End Sub
 
-  Private Sub FormSetting_Shown(sender As Object, e As EventArgs)
+  Private Sub FormSetting_Shown(sender As Object, e As EventArgs) Handles Me.Shown
     Dim s As String = Lang("打开窗口 [" & Me.Text & "] ", "Open Window [" & Me.Text & "] ")
     If InStr(mShowType, "Setting") > 0 Then
       s = s & Lang("(通过按[设置算法])", "By Press[Setting APP]")

@@ -1,0 +1,76 @@
+' gcBasePath is shared, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' A fresh base folder per test (INI\, Buffer\, SIM\ for the simulated chips), the host's Dev and
+''' Opt as the example fills them, and runs of ClassApp operations that collect every report.
+''' </summary>
+Public MustInherit Class TestBase
+    Implements IDisposable
+
+    Friend Delegate Sub EditIni(ByRef a As AppIniStructure)
+
+    Protected ReadOnly Base As String
+    Protected Dev As gDeviceStructure
+    Protected Opt As gOptionStructure
+    Protected ReadOnly Reports As New List(Of String)
+
+    Protected Sub New()
+        Base = Path.Combine(Path.GetTempPath(), "galnevia-" & Guid.NewGuid.ToString("N"))
+        gcBasePath = Base
+        Directory.CreateDirectory(Path.Combine(Base, "INI"))
+        Dev = Example.Program.NewDev()
+        Opt = Example.Program.NewOpt()
+        Directory.CreateDirectory(Opt.BufferPath)
+    End Sub
+
+    Protected ReadOnly Property IniFile As String
+        Get
+            Return Base & "\INI\eMMC_Partition_MTK_SlcWrRel_Size_X4.ini"
+        End Get
+    End Property
+
+    ''' <summary>Puts a chip in socket n (1..9); the simulator makes its files on first use.</summary>
+    Protected Function AddChip(ByVal n As Integer) As String
+        Return Directory.CreateDirectory(Path.Combine(Base, "SIM", CStr(n))).FullName
+    End Function
+
+    ''' <summary>Saves the settings file: the defaults, changed by edit.</summary>
+    Friend Sub SaveSettings(ByVal edit As EditIni)
+        Dim a As New AppIniStructure
+        ModuleApp.ReadAppIni(True, a, Dev, Opt, IniFile)
+        edit(a)
+        Assert.True(ModuleApp.WriteAppIni(a, IniFile))
+    End Sub
+
+    ''' <summary>Runs one operation as the host does, on this thread, and returns its reports.</summary>
+    Protected Function Run(ByVal oper As String) As List(Of String)
+        Dim app As New ClassApp
+        AddHandler app.ReportApp, Sub(rep)
+                                      SyncLock Reports
+                                          Reports.Add(rep)
+                                      End SyncLock
+                                  End Sub
+        app.Dev = Dev : app.Opt = Opt
+        app.GetAppIni(True)
+        app.ThreadDowork(oper)
+        Return Reports
+    End Function
+
+    ''' <summary>Per-socket results 0..7 of the last StopProgram report (1 passed, 0 failed).</summary>
+    Protected Function Results() As Integer()
+        Dim stopRep As String = Reports.Last(Function(r) r.Split({"//"}, StringSplitOptions.None)(1) = "StopProgram")
+        Return stopRep.Split({"//"}, StringSplitOptions.None)(2).Split({"++"}, StringSplitOptions.None).Take(8).Select(Function(x) CInt(x)).ToArray()
+    End Function
+
+    Protected Function AllText() As String
+        Return String.Join(vbLf, Reports)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(Base, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
