@@ -18,6 +18,9 @@ Public Module Program
         Dim opt As gOptionStructure = NewOpt()
         Directory.CreateDirectory(Path.Combine(gcBasePath, "INI"))
         Directory.CreateDirectory(opt.BufferPath)
+        ' The host's buffer folder always holds its data buffer, even when it is empty.
+        Dim buffer0 As String = Path.Combine(opt.BufferPath, "Buffer0.buf")
+        If Not File.Exists(buffer0) Then File.WriteAllBytes(buffer0, New Byte() {})
 
         Select Case args(0)
             Case "Setting", "UpdateAppDevOpt", "ReportSetting"

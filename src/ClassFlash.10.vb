@@ -218,7 +218,7 @@ Partial Friend Class ClassFlash
         End If
         info = info & " NoneBuffer=" & mOpt.NoneBuffer.ToString
         info = info & " ParType=" & Part.ParType
-        Dim fname As String = mOpt.BufferPath & "\buffer0.par"
+        Dim fname As String = mOpt.BufferPath & "\Buffer0.par"
         If Not IO.File.Exists(fname) Then Return False
         Dim tm As Date = My.Computer.FileSystem.GetFileInfo(fname).LastWriteTime
         info = info & " " & tm.ToLongTimeString()
@@ -281,7 +281,7 @@ Partial Friend Class ClassFlash
         Dim u As gRes = Dll.SetTimeout(mOpt.PulseNand, mOpt.TimeOutNand, 4000)
         If isCancel(u) Then Return False
         If Not eMmcSelectArea(0, Report2.Md) Then Return False
-        Dim buf() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+        Dim buf() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
 
         Dim ers As Integer
         Dim md As Integer
@@ -371,7 +371,7 @@ Partial Friend Class ClassFlash
         Dim u As gRes = Dll.SetTimeout(mOpt.PulseNand, mOpt.TimeOutNand, 4000)
         If isCancel(u) Then Return False
         If Not eMmcSelectArea(0, Report2.Md) Then Return False
-        Dim bsiz() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+        Dim bsiz() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
 
         Dim ers As Integer
         Dim md As Integer
@@ -415,7 +415,7 @@ Partial Friend Class ClassFlash
 
             Dim vrmd As Integer
             Dim cec(511) As Byte
-            Dim svin() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+            Dim svin() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
             ' A shorter buffer file is padded with zeros, so indexes 177 and 179 always exist.
             ReDim Preserve svin(511)
             Dim vb As Byte = 0

@@ -536,7 +536,7 @@ Partial Class ClassFlash
 
         ' This function has no exception handler. A missing buffer1.buf throws to the caller, and
         ' so does one shorter than the register offset when an error is reported.
-        Dim Buffer() As Byte = File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+        Dim Buffer() As Byte = File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
 
         ' bl8 is set for devices whose name contains "_2GB" or whose first NAND size is at most
         ' &H80000000 (2,147,483,648 bytes).
@@ -591,7 +591,7 @@ Partial Class ClassFlash
                 CrcOk As Boolean,
                 index As Integer
 
-            Dim Buffer() As Byte = File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+            Dim Buffer() As Byte = File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
             ' Pads or cuts the buffer to exactly 512 bytes, so Buffer(index) in the error message
             ' stays in range.
             ReDim Preserve Buffer(511)

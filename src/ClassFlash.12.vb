@@ -626,7 +626,7 @@ Partial Friend Class ClassFlash
         Dim sFile As String
         Dim sMes As String
 
-        sFile = mOpt.BufferPath & "\buffer1.buf"
+        sFile = mOpt.BufferPath & "\Buffer1.buf"
         If Not File.Exists(sFile) Then
             ReportError("设置错误", "找不到缓冲区EXT_CSD, 设置错误在 SLC")
             Return False

@@ -212,7 +212,7 @@ Partial Friend Class ClassFlash
     End Function
 
     ''' <summary>
-    ''' Final check. Bytes 136..154, 177 and 179 must always match. Bytes 155, 156, 167 and the
+    ''' Final check. Bytes 136..154, 177 and 179 (less its access bits) must always match. Bytes 155, 156, 167 and the
     ''' optional group are compared only when SetExtCsd flags them, and other bytes are never
     ''' compared.
     ''' </summary>
@@ -283,7 +283,10 @@ Partial Friend Class ClassFlash
                             cfgStr &= byt & "=" & Hex00(ecsd(byt)) & ","
                         End If
                     Case 179, 177
-                        If BackExtCsd(byt) <> ecsd(byt) Then
+                        ' PARTITION_ACCESS (179 bits 0-2) follows the partition selected last, so
+                        ' it is left out of the comparison.
+                        Dim mask As Byte = If(byt = 179, &HF8, &HFF)
+                        If (BackExtCsd(byt) And mask) <> (ecsd(byt) And mask) Then
                             Report2.Md = Report2.Md And (255 - m)
                             errStr = "[EVED0179]! 读取到非设置值EXT_CSD[" & byt & "]=" & Hex(BackExtCsd(byt))
                             ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & errStr)
@@ -329,7 +332,7 @@ verify_next:
         ecsd = New Byte(511) {}
         ecsd = Get_CFG_ECSD_Cval(mAppIni.SetCfgMode)
 
-        Dim buf0 As String = mOpt.BufferPath & "\buffer1.buf"
+        Dim buf0 As String = mOpt.BufferPath & "\Buffer1.buf"
         If Not File.Exists(buf0) Then
             ReportError("设置错误", "检测分区属性失败，找不到缓冲区EXT_CSD[EGSC000]! ")
             Report2.Md = 0

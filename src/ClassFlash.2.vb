@@ -453,7 +453,7 @@ SkipLoop:
                                 Return False
                             Else
                                 ReportAlarm("没有发现内存卡, 改为联机模式烧录", False)
-                                mAppIni.ProgramMode = ModuleApp.gProgramMode.Normal
+                                mAppIni.ProgramModeOnce = ModuleApp.gProgramMode.Normal
                             End If
                         End If
                     Case ModuleApp.gProgramMode.CopyMaster

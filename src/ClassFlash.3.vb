@@ -260,7 +260,7 @@ Partial Friend Class ClassFlash
         Try
             ' FileInfo.Length throws when buffer0.buf does not exist. The Catch then shows a
             ' message box and returns False.
-            Dim buf0Size As Long = My.Computer.FileSystem.GetFileInfo(mOpt.BufferPath & "\buffer0.buf").Length
+            Dim buf0Size As Long = My.Computer.FileSystem.GetFileInfo(mOpt.BufferPath & "\Buffer0.buf").Length
             Dim driveReady As IO.DriveInfo() = IO.DriveInfo.GetDrives
             ' The root compare ignores case. A path whose root matches no drive, such as a UNC
             ' path, falls through to True.
@@ -357,7 +357,7 @@ Partial Friend Class ClassFlash
             ' Old .par files and MasterNote.ini are deleted before ClearBuffer, so none from an
             ' earlier image stays beside the new buffers.
             For nb As Integer = 0 To 4
-                Dim fParName As String = mOpt.BufferPath & "\buffer" & nb.ToString & ".par"
+                Dim fParName As String = mOpt.BufferPath & "\Buffer" & nb.ToString & ".par"
                 If File.Exists(fParName) Then File.Delete(fParName)
             Next
 
@@ -831,7 +831,10 @@ Partial Friend Class ClassFlash
 
         'Set ECSD Value
         If bRes Then
-            ' This runs whenever everything above passed, whether or not area 1 was selected.
+            ' This runs whenever everything above passed, whether or not area 1 was selected. The
+            ' target is the EXT_CSD image in Buffer1.buf.
+            mSetEcsdVal = File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
+            ReDim Preserve mSetEcsdVal(511)
             bRes = SetPartCofig_VerifyLast(mSetEcsdVal)
         End If
 

@@ -181,7 +181,7 @@ Partial Friend Class ClassFlash
         Try
             Dim buff() As Byte = New Byte(511) {}
             For i As Integer = 0 To 3
-                Dim buf As String = mOpt.BufferPath & "\buffer" & i.ToString & ".buf"
+                Dim buf As String = mOpt.BufferPath & "\Buffer" & i.ToString & ".buf"
                 Dim fs As New FileStream(buf, FileMode.OpenOrCreate, FileAccess.Write)
                 ' Setting the length to 0 first drops the old content before the new length is
                 ' set.
@@ -427,7 +427,7 @@ Partial Friend Class ClassFlash
                     cmd = "Read"
                 End If
                 mPar(0) = mDev.Manu & "," & mDev.Device & "," & cmd & "," & mCID(adNo) & "," & CStr(0)
-                System.IO.File.WriteAllLines(mOpt.BufferPath & "\buffer" & area.ToString & ".par", mPar)
+                System.IO.File.WriteAllLines(mOpt.BufferPath & "\Buffer" & area.ToString & ".par", mPar)
             Else
                 CreateNewPar(area)
             End If

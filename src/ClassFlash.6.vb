@@ -275,7 +275,7 @@ Partial Friend Class ClassFlash
     Private Function eMmcSetSlcWrRel(ByRef setPar As Boolean) As Boolean
         ReportStart("正在设置", Lang("正在设置 SLC & WR_REL_SET", "Setting SLC & WR_REL_SET ") & CalcAdNo(Report2.Md) & " …")
 
-        Dim t As String = mOpt.BufferPath & "\buffer1.buf"
+        Dim t As String = mOpt.BufferPath & "\Buffer1.buf"
         If Not IO.File.Exists(t) Then
             ReportError("设置错误", "设置分区属性失败 SLC & WR_REL_SET，找不到缓冲区EXT_CSD [ESLR001]! ")
             Report2.Md = 0 : Return False

@@ -24,7 +24,7 @@ Partial Class ClassFlash
 
         ReportStart("正在设置", Lang("正在设置 SLC", "Setting SLC") & CalcAdNo(Report2.Md) & " …")
 
-        bufFile = mOpt.BufferPath & "\buffer1.buf"
+        bufFile = mOpt.BufferPath & "\Buffer1.buf"
         If Not System.IO.File.Exists(bufFile) Then
             ReportError("设置错误", "设置分区属性失败在 SLC，找不到缓冲区EXT_CSD [ESLC001]!")
             Report2.Md = 0
@@ -220,7 +220,7 @@ Partial Class ClassFlash
 
         ReportStart("正在设置", Lang("正在设置 WR_REL_SET", "Setting WR_REL_SET") & CalcAdNo(Report2.Md) & " ……")
 
-        bufFile = mOpt.BufferPath & "\buffer1.buf"
+        bufFile = mOpt.BufferPath & "\Buffer1.buf"
         If Not System.IO.File.Exists(bufFile) Then
             ReportError("设置错误", "设置分区属性失败在 WR_REL_SET找不到缓冲区EXT_CSD [ESWR001]!")
             Report2.Md = 0

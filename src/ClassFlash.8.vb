@@ -194,7 +194,7 @@ Partial Friend Class ClassFlash
                         ' A reused table has no buffer data. buffer0.buf is cut to zero length so
                         ' stale data cannot be programmed.
                         mOpt.NoneBuffer = True
-                        pathName = mOpt.BufferPath & "\buffer0.buf"
+                        pathName = mOpt.BufferPath & "\Buffer0.buf"
                         Dim fs As FileStream = New FileStream(pathName, FileMode.OpenOrCreate, FileAccess.Write)
                         fs.SetLength(0)
                         fs.Close()
@@ -237,7 +237,7 @@ Partial Friend Class ClassFlash
                             mOpt.ProjectName = ""
                             mOpt.FileName(0) = "母片分区表：" & masterInfo
                             mOpt.NoneBuffer = True
-                            pathName = mOpt.BufferPath & "\buffer0.buf"
+                            pathName = mOpt.BufferPath & "\Buffer0.buf"
                             Dim fs As FileStream = New FileStream(pathName, FileMode.OpenOrCreate, FileAccess.Write)
                             fs.SetLength(0)
                             fs.Close()
@@ -255,7 +255,7 @@ Partial Friend Class ClassFlash
             For b As Integer = 0 To 3
                 ' Old .par files are removed first, so a failed scan never leaves a mix of new and
                 ' old ranges.
-                pathName = mOpt.BufferPath & "\buffer" & b.ToString & ".par"
+                pathName = mOpt.BufferPath & "\Buffer" & b.ToString & ".par"
                 If System.IO.File.Exists(pathName) Then System.IO.File.Delete(pathName)
             Next
             '
@@ -301,14 +301,14 @@ Partial Friend Class ClassFlash
             Report2.Md = maxMd
             If Not ok Then
                 For b As Integer = 0 To 3
-                    pathName = mOpt.BufferPath & "\buffer" & b.ToString & ".par"
+                    pathName = mOpt.BufferPath & "\Buffer" & b.ToString & ".par"
                     If System.IO.File.Exists(pathName) Then System.IO.File.Delete(pathName)
                 Next
                 ReportError("分析母片错误", "分析母片错误(ESM06)")
                 Return False
             End If
             '
-            pathName = mOpt.BufferPath & "\buffer1.buf"
+            pathName = mOpt.BufferPath & "\Buffer1.buf"
             System.IO.File.WriteAllBytes(pathName, ExtCsd)
             '
             ReportSuccess("分析完成", "分析母片完成, 可以到【文件】【保存母片分区表】菜单进行保存, 方便日后使用相同母片时无需再进行分析")
@@ -331,7 +331,7 @@ Partial Friend Class ClassFlash
             System.IO.File.WriteAllLines(mOpt.BufferPath & "\MasterNote.ini", parinfo1)
             mOpt.FileName = New String(4) {}
             mOpt.FileName(0) = "母片分区表：" & parinfo1(0)
-            pathName = mOpt.BufferPath & "\buffer0.buf"
+            pathName = mOpt.BufferPath & "\Buffer0.buf"
             Dim fs1 As FileStream = New FileStream(pathName, FileMode.OpenOrCreate, FileAccess.Write)
             fs1.SetLength(0)
             fs1.Close()
@@ -470,7 +470,7 @@ Partial Friend Class ClassFlash
                 Next
                 al(0) = mDev.Manu & "," & mDev.Device & "," & "ScanMaster" & "," & mCID(8) & "," & "0"
                 '
-                System.IO.File.WriteAllLines(mOpt.BufferPath & "\buffer0.par", al)
+                System.IO.File.WriteAllLines(mOpt.BufferPath & "\Buffer0.par", al)
             End If
 
             Dim info As String
@@ -745,8 +745,10 @@ Partial Friend Class ClassFlash
         If mdNo > mDev.Md Then mdNo = 0
         maxParCount = Part.ParAddrChip.GetLength(1) - 1
         ReDim parAddrSource(maxParCount)
+        ' The one-shot operations follow ProgramModeOnce, the auto ones ProgramMode.
+        Dim mode As gProgramMode = If(once, mAppIni.ProgramModeOnce, mAppIni.ProgramMode)
 
-        If Not (area = 0 And mAppIni.ProgramMode = gProgramMode.CopyMaster And Report2.OperByUpMain <> "ReadFlash") Then
+        If Not (area = 0 And mode = gProgramMode.CopyMaster And Report2.OperByUpMain <> "ReadFlash") Then
             If mOpt.NoneBuffer Then
                 If mOpt.FileName(area) IsNot Nothing Then
                     If mOpt.ImageName <> "" Then
@@ -765,7 +767,7 @@ Partial Friend Class ClassFlash
         pageSize = mDev.SizeNandPage(0)
         ' Copy modes read from master card addresses with the copy block size. Normal mode and
         ' ReadFlash use file offsets with the normal block size.
-        If mAppIni.ProgramMode <> gProgramMode.Normal And Report2.OperByUpMain <> "ReadFlash" Then
+        If mode <> gProgramMode.Normal And Report2.OperByUpMain <> "ReadFlash" Then
             blocksize = mBlockSizeCopy
             For i As Integer = 0 To maxParCount
                 parAddrSource(i) = Part.ParAddrCard(area, i)

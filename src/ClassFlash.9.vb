@@ -39,7 +39,7 @@ Partial Friend Class ClassFlash
                     sName = mOpt.FileName(area)
                 End If
             Else
-                sName = mOpt.BufferPath + "\buffer" + area.ToString + ".buf"
+                sName = mOpt.BufferPath + "\Buffer" + area.ToString + ".buf"
             End If
             ' In CopyMaster mode the user area does not need a source file, so the existence check
             ' is skipped.
@@ -328,7 +328,7 @@ Partial Friend Class ClassFlash
             ' After a read, the chip is compared against the buffer files, whatever the NoneBuffer
             ' setting.
             If Report2.OperByUpMain = "ReadFlash" Then
-                sName = mOpt.BufferPath + "\buffer" + area.ToString + ".buf"
+                sName = mOpt.BufferPath + "\Buffer" + area.ToString + ".buf"
                 If Not File.Exists(sName) Then
                     If mOpt.ImageName <> "" Or area > 0 Then
                         ReportAlarm("忽略校验" & mAreaName(area) & ", 找不到对应数据文件", False)
@@ -347,7 +347,7 @@ Partial Friend Class ClassFlash
                         sName = mOpt.FileName(area)
                     End If
                 Else
-                    sName = mOpt.BufferPath + "\buffer" + area.ToString + ".buf"
+                    sName = mOpt.BufferPath + "\Buffer" + area.ToString + ".buf"
                 End If
                 If mAppIni.ProgramMode = gProgramMode.CopyMaster And area = 0 Then
 
@@ -614,7 +614,7 @@ Partial Friend Class ClassFlash
             Dim device, pointer As Integer
             Dim verified As Boolean
             Dim buf(511) As Byte
-            Dim bufSrc() As Byte = File.ReadAllBytes(mOpt.BufferPath + "\buffer1.buf")
+            Dim bufSrc() As Byte = File.ReadAllBytes(mOpt.BufferPath + "\Buffer1.buf")
             ' A shorter file is padded with zeros, so bytes missing from the file are expected to
             ' be 0.
             ReDim Preserve bufSrc(511)

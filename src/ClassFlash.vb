@@ -191,6 +191,7 @@ Partial Friend Class ClassFlash
                     mOperByUpMain = Lang("编程", "Program")
                 Case "VerifyFlash"
                     mOperByUpMain = Lang("校验", "Verify")
+                Case "ScanMaster"
                     mOperByUpMain = "编程器主机" & (Report2.AppId + 1).ToString & " 分析母片数据"
                 Case "CheckMaster"
                     mOperByUpMain = "编程器主机" & (Report2.AppId + 1).ToString & " 检查母片信息"

@@ -207,12 +207,12 @@ Partial Public Class FormSetting
             End If
         End If
         If bln1 = True Then
-            Dim i, k As Integer, bytBuf() As Byte = System.IO.File.ReadAllBytes(mOpt.BufferPath & "\buffer1.buf")
+            Dim i, k As Integer, bytBuf() As Byte = System.IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
             ' Forces the buffer to exactly 512 bytes. A shorter file is zero-filled, so registers
             ' past its end read as 0 and count as unset below. A longer file is cut.
             ReDim Preserve bytBuf(511)                                                      '全部变量相关参数
             Dim strBufChk As String = ""
-            Dim ss2 As String = mOpt.BufferPath & "\buffer0.par"
+            Dim ss2 As String = mOpt.BufferPath & "\Buffer0.par"
             If System.IO.File.Exists(ss2) = True Then
                 Dim sr() As String = System.IO.File.ReadAllLines(ss2)
                 ' Only the third comma-separated field of the first line names the buffer source.

@@ -22,6 +22,7 @@ Public MustInherit Class TestBase
         Dev = Example.Program.NewDev()
         Opt = Example.Program.NewOpt()
         Directory.CreateDirectory(Opt.BufferPath)
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer0.buf"), New Byte() {})
     End Sub
 
     Protected ReadOnly Property IniFile As String
@@ -34,6 +35,50 @@ Public MustInherit Class TestBase
     Protected Function AddChip(ByVal n As Integer) As String
         Return Directory.CreateDirectory(Path.Combine(Base, "SIM", CStr(n))).FullName
     End Function
+
+    ''' <summary>The host leaves every socket but those in mask unconnected (MdNc).</summary>
+    Protected Sub UseSockets(ByVal mask As Integer)
+        Opt.MdNc(0) = &HFF And Not mask
+    End Sub
+
+    ''' <summary>Data file of a partition (USER, BOOT1, ...) of the chip in socket n.</summary>
+    Protected Function ChipFile(ByVal n As Integer, ByVal part As String) As String
+        Return Path.Combine(Base, "SIM", CStr(n), part & ".bin")
+    End Function
+
+    Protected Shared Sub WriteAt(ByVal fileName As String, ByVal addr As Long, ByVal data() As Byte)
+        Using fs As New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write)
+            fs.Position = addr
+            fs.Write(data, 0, data.Length)
+        End Using
+    End Sub
+
+    Protected Shared Function ReadAt(ByVal fileName As String, ByVal addr As Long, ByVal length As Integer) As Byte()
+        Dim data(length - 1) As Byte
+        Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+            fs.Position = addr
+            fs.Read(data, 0, length)
+        End Using
+        Return data
+    End Function
+
+    Protected Shared Function Pattern(ByVal length As Integer, ByVal seed As Integer) As Byte()
+        Dim data(length - 1) As Byte
+        Call New Random(seed).NextBytes(data)
+        Return data
+    End Function
+
+    ''' <summary>Buffer files for the USER data at chipAddr (as a ReadFlash leaves them) and a blank EXT_CSD image.</summary>
+    Protected Sub WriteUserBuffer(ByVal data() As Byte, ByVal chipAddr As Long)
+        Dim buf(CInt(chipAddr) + data.Length - 1) As Byte
+        data.CopyTo(buf, chipAddr)
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer0.buf"), buf)
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_64MB,Read,X,0", Hex(chipAddr) & ",0," & Hex(chipAddr) & "," & Hex(data.Length) & ",0"})
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf"), New Byte(511) {})
+        For area As Integer = 2 To 3
+            File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer" & area & ".par"), {"EMMC,EMMC_64MB,NewPar,0,0"})
+        Next
+    End Sub
 
     ''' <summary>Saves the settings file: the defaults, changed by edit.</summary>
     Friend Sub SaveSettings(ByVal edit As EditIni)

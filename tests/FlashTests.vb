@@ -1,0 +1,90 @@
+''' <summary>ReadFlash, EraseFlash, BlankFlash, ProgramFlash and VerifyFlash on two simulated chips.</summary>
+Public Class FlashTests
+    Inherits TestBase
+
+    Private ReadOnly Data() As Byte = Pattern(&H180000, 7)
+
+    Public Sub New()
+        AddChip(1) : AddChip(2)
+        UseSockets(&H3)
+    End Sub
+
+    <Fact>
+    Public Sub ReadFlashCopiesTheChipIntoTheBuffer()
+        WriteAt(ChipFile(1, "USER"), &H100000, Data)
+        Run("ReadFlash")
+        Assert.Equal(1, Results()(0))
+        Assert.Equal(Data, ReadAt(Path.Combine(Opt.BufferPath, "Buffer0.buf"), &H100000, Data.Length))
+        Assert.Equal("100000,0,100000,200000,0", File.ReadAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"))(1))
+        Assert.Equal(File.ReadAllBytes(Path.Combine(Base, "SIM", "1", "EXT_CSD.bin")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
+        Assert.Contains("校验完成 USER", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub EraseFlashZeroesBothChips()
+        WriteAt(ChipFile(1, "USER"), 0, Data) : WriteAt(ChipFile(2, "BOOT1"), 0, Data.Take(&H1000).ToArray())
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf"), New Byte(511) {})
+        Run("EraseFlash")
+        Assert.Equal({1, 1}, Results().Take(2))
+        Assert.False(File.ReadAllBytes(ChipFile(1, "USER")).Any(Function(b) b <> 0))
+        Assert.False(File.ReadAllBytes(ChipFile(2, "BOOT1")).Any(Function(b) b <> 0))
+    End Sub
+
+    <Fact>
+    Public Sub BlankFlashFailsTheChipHoldingData()
+        WriteAt(ChipFile(2, "USER"), &H200000, {&H5A})
+        Run("BlankFlash")
+        Assert.Equal({1, 0}, Results().Take(2))
+        Assert.Contains("查空错误 USER (#2)", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub ProgramFlashWritesTheBufferIntoBothChips()
+        WriteUserBuffer(Data, &H100000)
+        Run("ProgramFlash")
+        Assert.Equal({1, 1}, Results().Take(2))
+        For n As Integer = 1 To 2
+            Assert.Equal(Data, ReadAt(ChipFile(n, "USER"), &H100000, Data.Length))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub VerifyFlashFailsTheChipThatDiffers()
+        WriteUserBuffer(Data, &H100000)
+        WriteAt(ChipFile(1, "USER"), &H100000, Data)
+        Data(5) = CByte(Data(5) Xor &HFF)
+        WriteAt(ChipFile(2, "USER"), &H100000, Data)
+        Run("VerifyFlash")
+        Assert.Equal({1, 0}, Results().Take(2))
+        Assert.Contains("校验错误 USER (#2)", AllText())
+        Assert.Contains("Verify完成", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub VerifyFlashChecksBootDataAndPartitionConfig()
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer2.buf"), Data.Take(&H80000).ToArray())
+        WriteUserBuffer(Data, &H100000)
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer2.par"), {"EMMC,EMMC_64MB,Read,X,0", "0,0,0,80000,0"})
+        SaveSettings(Sub(ByRef a) a.SelectAreaOnce(2) = True)
+        Run("CheckId") : Reports.Clear()
+        WriteAt(Path.Combine(Opt.BufferPath, "Buffer1.buf"), 140, {&HD6})
+        For n As Integer = 1 To 2
+            WriteAt(Path.Combine(Base, "SIM", CStr(n), "EXT_CSD.bin"), 140, {&HD6})
+            WriteAt(ChipFile(n, "USER"), &H100000, Data)
+            WriteAt(ChipFile(n, "BOOT1"), 0, Data.Take(&H80000).ToArray())
+        Next
+        Run("VerifyFlash")
+        Assert.Equal({1, 1}, Results().Take(2))
+        Assert.Contains("Verify Part-Config Success", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub PartitionFileWithWrongSumStopsProgramming()
+        WriteUserBuffer(Data, &H100000)
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_64MB,Read,X,5", "100000,0,100000,180000,4"})
+        Run("ProgramFlash")
+        Assert.Equal({0, 0}, Results().Take(2))
+        Assert.Contains("[ECP01]", AllText())
+        Assert.False(File.Exists(ChipFile(2, "USER")))
+    End Sub
+End Class
