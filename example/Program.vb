@@ -70,7 +70,7 @@ Public Module Program
         opt.AppId = 0 : opt.AppName = AppName : opt.Language = "English"
         opt.BasePath = gcBasePath : opt.BufferPath = Path.Combine(gcBasePath, "Buffer")
         opt.MdNc = New Integer(7) {} : opt.MbVer = "E" : opt.ChecksumAlgo = "CheckSum32"
-        opt.SelectAreaSize = New Long(4) {} : opt.FileName = New String(4) {} : opt.ChecksumValue = New String(4) {}
+        opt.SelectAreaSize = New Long(4) {} : opt.FileName = {"", "", "", "", ""} : opt.ChecksumValue = {"", "", "", "", ""}
         opt.IdManuEmmc = {"15"} : opt.IdDevEmmc = {"454D4D433634"}
         opt.ImageName = "" : opt.ProjectName = ""
         opt.PulseNand = 1 : opt.TimeOutNand = 1000 : opt.TimeEraseNand = 3000 : opt.TimeOutNandMlc = 1000

@@ -643,12 +643,15 @@ Partial Class ClassFlash
 
     Friend Sub ScanChip()
         Report2.MassMode = False
+        ' Every connected socket, as AutoProgram with AdNo 0.
+        Report2.Md = (CInt(2 ^ mDev.Md) - 1) And (255 - Report2.MdNc)
+        Report2.MdStart = Report2.Md
 
         Dim ok As Boolean = AutoStart()
         If ok Then
-            AutoRun()
+            ok = AutoRun()
         End If
-        ' StopProgram always runs and receives whether AutoStart succeeded.
+        ' StopProgram always runs and receives whether AutoStart and AutoRun succeeded.
         StopProgram(ok)
     End Sub
 

@@ -164,8 +164,9 @@ Partial Friend Class ClassFlash
     End Function
 
     ''' <summary>
-    ''' Reads each remaining socket back and compares 136..156, 162, 163 and 167 with the targets,
-    ''' whatever the SetExtCsd flags say. The first mismatch drops the socket.
+    ''' Reads each remaining socket back and compares 136..156 and 167 with the targets, and 162 and
+    ''' 163 when SetExtCsd flags them (as SetPartCofig_Write writes them). The first mismatch drops
+    ''' the socket.
     ''' </summary>
     Private Function SetPartCofig_Verify(ByVal ecsd As Byte()) As Boolean
         ReportOnceStart(Lang("正在校验", "Verify"), Lang("正在校验分区属性", "Verify eMMC Configuration") & CalcAdNo(Report2.Md) & " …")
@@ -192,7 +193,7 @@ Partial Friend Class ClassFlash
                             Exit For
                         End If
                     Case 162, 163
-                        If BackExtCsd(byt) <> ecsd(byt) Then
+                        If mAppIni.SetExtCsd(byt) AndAlso BackExtCsd(byt) <> ecsd(byt) Then
                             Report2.Md = Report2.Md And (255 - m)
                             ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & "(EVED" & AddPreString(byt, "", 3))
                             Exit For

@@ -717,6 +717,7 @@ Module ModuleApp
             tmp = GetS("RecheckDevice", buf) : If init Or tmp = "0" Then a.RecheckDevice = False Else a.RecheckDevice = CBool(tmp)
             tmp = GetS("UpdateIdByRead", buf) : If init Or tmp = "0" Then a.UpdateIdByRead = False Else a.UpdateIdByRead = CBool(tmp)
             tmp = GetS("CheckIdTimes", buf) : If init Or tmp = "0" Then a.CheckIdTimes = 0 Else a.CheckIdTimes = CInt(tmp)
+            a.SetCfgMode = GetS("SetCfgMode", buf)
             '2022-05-31 MTK
 
             If InStr(gcAppName, "SetPSA") > 0 Then
@@ -821,7 +822,7 @@ Module ModuleApp
                 '2022-05-31 MTK
                 a.StopByOtp166 = True : a.StopByOtp166Value = &H15
                 a.StopByOtp157 = True : a.StopByOtp157Value = {0, 3, &HAB}
-                ' Only this branch reads SetCfgMode from the file. On init or an absent key it
+                ' This branch reads SetCfgMode again from the file. On init or an absent key it
                 ' takes the first index from 1 up whose gSetCfgDev entry occurs in the upper-cased
                 ' device name, or 1 if none does. A saved index at or beyond the list length
                 ' becomes 0.
@@ -881,8 +882,7 @@ Module ModuleApp
                     a.StopByExtCsdVal = extCsdVal
                 End If
             Else
-                ' Outside the branch that reads SetCfgMode, this uses whatever SetCfgMode the
-                ' caller's structure held.
+                ' This uses the SetCfgMode read from the file above.
                 a.StopByExtCsdVal = StopByExtCsdVal_Default(a.SetCfgMode)
             End If
             Return True

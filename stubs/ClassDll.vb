@@ -197,8 +197,12 @@ Namespace UP2013DLL
             End Get
         End Property
 
-        ''' <summary>Sockets whose chip is in place, bit 8 for socket 9; resBytes gets the supply voltages.</summary>
+        ''' <summary>
+        ''' Sockets whose chip is in place, bit 8 for socket 9; resBytes gets the supply voltages. A
+        ''' reading takes 50 ms, as on the programmer.
+        ''' </summary>
         Public Function CheckTouch(ByRef resBytes As String, ByRef touchOk As Integer, ByRef initVal As Integer) As gRes
+            Threading.Thread.Sleep(50)
             touchOk = PresentMask(&H1FF)
             resBytes = New String("0"c, 36)
             For i As Integer = 0 To 8

@@ -90,6 +90,18 @@ Public MustInherit Class TestBase
 
     ''' <summary>Runs one operation as the host does, on this thread, and returns its reports.</summary>
     Protected Function Run(ByVal oper As String) As List(Of String)
+        NewApp().ThreadDowork(oper)
+        Return Reports
+    End Function
+
+    ''' <summary>Starts an operation on the worker thread, as the host does.</summary>
+    Protected Function StartWorker(ByVal oper As String) As ClassApp
+        Dim app As ClassApp = NewApp()
+        app.FlashDoWork(oper)
+        Return app
+    End Function
+
+    Private Function NewApp() As ClassApp
         Dim app As New ClassApp
         AddHandler app.ReportApp, Sub(rep)
                                       SyncLock Reports
@@ -98,13 +110,27 @@ Public MustInherit Class TestBase
                                   End Sub
         app.Dev = Dev : app.Opt = Opt
         app.GetAppIni(True)
-        app.ThreadDowork(oper)
-        Return Reports
+        Return app
     End Function
+
+    ''' <summary>Waits up to a minute for the reports to meet done.</summary>
+    Protected Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim t As Date = Now.AddMinutes(1)
+        Do
+            SyncLock Reports
+                If done() Then Exit Sub
+            End SyncLock
+            Assert.True(Now < t, "timed out")
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
 
     ''' <summary>Per-socket results 0..7 of the last StopProgram report (1 passed, 0 failed).</summary>
     Protected Function Results() As Integer()
-        Dim stopRep As String = Reports.Last(Function(r) r.Split({"//"}, StringSplitOptions.None)(1) = "StopProgram")
+        Dim stopRep As String
+        SyncLock Reports
+            stopRep = Reports.Last(Function(r) r.Split({"//"}, StringSplitOptions.None)(1) = "StopProgram")
+        End SyncLock
         Return stopRep.Split({"//"}, StringSplitOptions.None)(2).Split({"++"}, StringSplitOptions.None).Take(8).Select(Function(x) CInt(x)).ToArray()
     End Function
 
