@@ -14,7 +14,7 @@ export MONO_IOMAP=all
 out=$(mktemp)
 status=0
 timeout 1500 xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe \
-  tests/bin/Debug/net48/Tests.dll | tee "$out" || status=$?
+  tests/bin/Debug/net48/Tests.dll -noshadow | tee "$out" || status=$?
 sed -nE 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1 \2 \3 \4/p' "$out" |
   while read -r total errors failed skipped; do
     echo "$((total - errors - failed - skipped)) passed, $((errors + failed)) failed"

@@ -57,10 +57,10 @@ Public Module Program
 
     Public Function NewDev() As gDeviceStructure
         Dim dev As gDeviceStructure
-        dev.Device = "EMMC_64MB" : dev.Manu = "EMMC"
+        dev.Device = "EMMC_128MB" : dev.Manu = "EMMC"
         dev.IdManuNand = "15" : dev.IdDevNand = "454D4D433634"
         dev.LgoName = {"EMMCPRO"} : dev.LibSum = 6 : dev.Md = 8
-        dev.SizeNand = {64L * 1024 * 1024} : dev.SizeNandPage = {512}
+        dev.SizeNand = {128L * 1024 * 1024} : dev.SizeNandPage = {512}
         dev.SizeNandBlock = {4194304L} : dev.SizeNandBlockSum = {16}
         Return dev
     End Function

@@ -40,8 +40,9 @@ Partial Friend Class ClassFlash
                 WriteAppIni(mAppIni, gcBasePath & "\INI\eMMC_Partition_MTK_SlcWrRel_Size_X4.ini")
                 ReportAlarm("已切换烧录模式为【母片拷贝模式】", False)
             End If
-            ' mReadChecksum must hold at least four entries; indexes 0..3 are copied.
-            For ca As Integer = 0 To 3
+            ' USER and EXT_CSD take the sums CheckMaster read; BOOT1 and BOOT2 keep the ones the scan
+            ' just read into ChecksumValue(2..3).
+            For ca As Integer = 0 To 1
                 mOpt.ChecksumValue(ca) = mReadChecksum(ca)
             Next
 

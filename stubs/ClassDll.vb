@@ -46,7 +46,7 @@ Namespace UP2013DLL
             Dim fn As String = Path.Combine(SocketPath(i), "EXT_CSD.bin")
             If Not File.Exists(fn) Then
                 Dim e(511) As Byte
-                e(212) = 0 : e(213) = 0 : e(214) = 2 : e(215) = 0  'SEC_COUNT 0x20000 = 64 MiB
+                e(212) = 0 : e(213) = 0 : e(214) = 4 : e(215) = 0  'SEC_COUNT 0x40000 = 128 MiB
                 e(226) = 4 : e(168) = 1                          'BOOT 512 KiB, RPMB 128 KiB
                 e(160) = 7 : e(157) = 0 : e(158) = 1 : e(159) = 0 'partitioning support, MAX_ENH_SIZE_MULT
                 e(192) = 8 : e(196) = &H57 : e(221) = 1 : e(224) = 1 : e(241) = 1
@@ -348,12 +348,17 @@ Namespace UP2013DLL
             For i As Integer = 0 To 8
                 If (md And (1 << i)) = 0 OrElse Not Present(i) OrElse i > lastBlk.Length - 1 Then Continue For
                 Using fs As FileStream = OpenPart(i)
-                    Dim e As Long = Math.Min((lastBlk(i) + 1) * 512, fs.Length)
-                    Dim zero(1048575) As Byte
-                    fs.Position = addr * 512
-                    Do While fs.Position < e
-                        fs.Write(zero, 0, CInt(Math.Min(zero.Length, e - fs.Position)))
-                    Loop
+                    Dim size As Long = fs.Length
+                    Dim e As Long = Math.Min((lastBlk(i) + 1) * 512, size)
+                    If e = size Then
+                        fs.SetLength(addr * 512) : fs.SetLength(size)
+                    Else
+                        Dim zero(1048575) As Byte
+                        fs.Position = addr * 512
+                        Do While fs.Position < e
+                            fs.Write(zero, 0, CInt(Math.Min(zero.Length, e - fs.Position)))
+                        Loop
+                    End If
                 End Using
                 rmd = rmd Or (1 << i)
             Next

@@ -70,7 +70,7 @@ Public Class AutoTests
         Assert.Equal({1, 1}, Results().Take(2))
         AssertProgrammed(1) : AssertProgrammed(2)
         Assert.Equal(Data, ReadAt(ChipFile(9, "USER"), 0, Data.Length))
-        Assert.StartsWith("UP-848PRO Device=EMMC_64MB", Text.Encoding.ASCII.GetString(ReadAt(ChipFile(9, "BOOT1"), 0, 26)))
+        Assert.StartsWith("UP-848PRO Device=EMMC_128MB", Text.Encoding.ASCII.GetString(ReadAt(ChipFile(9, "BOOT1"), 0, 27)))
         Assert.Contains("下载数据到内存卡成功", AllText())
 
         Reports.Clear()

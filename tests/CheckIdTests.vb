@@ -12,7 +12,7 @@ Public Class CheckIdTests
             Assert.Contains("#" & n & ": ", AllText())
             Assert.Contains("MID=15, PNM=454D4D433634, PRV=10, CID=" & cid, AllText())
         Next
-        Assert.Contains("USER=64MB, BOOT=512KB, RPMB=128KB", AllText())
+        Assert.Contains("USER=128MB, BOOT=512KB, RPMB=128KB", AllText())
     End Sub
 
     <Fact>

@@ -64,7 +64,7 @@ Public Class FlashTests
     Public Sub VerifyFlashChecksBootDataAndPartitionConfig()
         File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer2.buf"), Data.Take(&H80000).ToArray())
         WriteUserBuffer(Data, &H100000)
-        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer2.par"), {"EMMC,EMMC_64MB,Read,X,0", "0,0,0,80000,0"})
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer2.par"), {"EMMC,EMMC_128MB,Read,X,0", "0,0,0,80000,0"})
         SaveSettings(Sub(ByRef a) a.SelectAreaOnce(2) = True)
         Run("CheckId") : Reports.Clear()
         WriteAt(Path.Combine(Opt.BufferPath, "Buffer1.buf"), 140, {&HD6})
@@ -81,7 +81,7 @@ Public Class FlashTests
     <Fact>
     Public Sub PartitionFileWithWrongSumStopsProgramming()
         WriteUserBuffer(Data, &H100000)
-        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_64MB,Read,X,5", "100000,0,100000,180000,4"})
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_128MB,Read,X,5", "100000,0,100000,180000,4"})
         Run("ProgramFlash")
         Assert.Equal({0, 0}, Results().Take(2))
         Assert.Contains("[ECP01]", AllText())

@@ -34,7 +34,7 @@ Public Class ModuleAppTests
     <Fact>
     Public Sub PartitionFileGivesSectorsAndSum()
         Dim fn As String = Path.Combine(Base, "Buffer0.par")
-        File.WriteAllLines(fn, {"EMMC,EMMC_64MB,Read,X,30", "0,0,0,100000,10", "200000,100000,200000,40000,20"})
+        File.WriteAllLines(fn, {"EMMC,EMMC_128MB,Read,X,30", "0,0,0,100000,10", "200000,100000,200000,40000,20"})
         Dim size() As Long = Nothing
         Dim sum As String = ""
         Assert.True(ModuleApp.GetUserDataSizeByCalcPar(fn, size, sum))

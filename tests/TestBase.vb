@@ -73,10 +73,10 @@ Public MustInherit Class TestBase
         Dim buf(CInt(chipAddr) + data.Length - 1) As Byte
         data.CopyTo(buf, chipAddr)
         File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer0.buf"), buf)
-        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_64MB,Read,X,0", Hex(chipAddr) & ",0," & Hex(chipAddr) & "," & Hex(data.Length) & ",0"})
+        File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"), {"EMMC,EMMC_128MB,Read,X,0", Hex(chipAddr) & ",0," & Hex(chipAddr) & "," & Hex(data.Length) & ",0"})
         File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf"), New Byte(511) {})
         For area As Integer = 2 To 3
-            File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer" & area & ".par"), {"EMMC,EMMC_64MB,NewPar,0,0"})
+            File.WriteAllLines(Path.Combine(Opt.BufferPath, "Buffer" & area & ".par"), {"EMMC,EMMC_128MB,NewPar,0,0"})
         Next
     End Sub
 
