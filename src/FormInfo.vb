@@ -28,6 +28,7 @@ Public Class FormInfo
         Controls.Add(txtInfo)
         Controls.Add(lstRows)
         Controls.Add(buttons)
+        AcceptButton = btnFirst : CancelButton = btnSecond
         StartPosition = FormStartPosition.CenterScreen
         ClientSize = New Size(640, 420)
     End Sub

@@ -572,9 +572,9 @@ Partial Public Class FormSetting
     ' Pushes the reset mAppIni back into the controls.
     DisplayAppIni()
 
-    DisplayAppIni_eMMC_pSLC_UD_GP_XCC_BMC(mAppIni, mSetCfgEcsdVal, False)
     mSetCfgModeNum = mAppIni.SetCfgMode
     mSetCfgEcsdVal = ModulePR_SLC_UD_GP_XCC_BMC.Get_CFG_ECSD_Cval(mSetCfgModeNum)
+    DisplayAppIni_eMMC_pSLC_UD_GP_XCC_BMC(mAppIni, mSetCfgEcsdVal, False)
 
     mBusy = False
   End Sub

@@ -35,7 +35,10 @@ Partial Public Class FormSetting
     ''' </summary>
     Private mUpdateAppDevOpt As Boolean
     Private mShowType As String
-    Private mBusy As Boolean
+    ''' <summary>
+    ''' True until FormSetting_Shown ends, so the designer's initial values raise no prompts.
+    ''' </summary>
+    Private mBusy As Boolean = True
     Private mAppIni As AppIniStructure
     Private mFormCloseType As String
     Private mShowAbout As Boolean

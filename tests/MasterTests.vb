@@ -97,10 +97,7 @@ Public Class MasterTests
                     Return form IsNot Nothing AndAlso form.Visible
                 End Function)
         Assert.True(form.YesNo)
-        form.Invoke(Sub()
-                        form.No = True
-                        form.Close()
-                    End Sub)
+        form.Invoke(Sub() form.CancelButton.PerformClick())
         WaitFor(Function() Reports.Any(Function(r) r.Contains("//ScanMasterOk//")))
         Assert.Contains("用户选择当前母片分区表", AllText())
         Assert.Equal(0, New FileInfo(Path.Combine(Opt.BufferPath, "Buffer0.buf")).Length)
