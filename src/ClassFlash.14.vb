@@ -213,9 +213,9 @@ Partial Friend Class ClassFlash
     End Function
 
     ''' <summary>
-    ''' Final check. Bytes 136..154, 177 and 179 (less its access bits) must always match. Bytes 155, 156, 167 and the
-    ''' optional group are compared only when SetExtCsd flags them, and other bytes are never
-    ''' compared.
+    ''' Final check. Bytes 136..154, 177 and 179 (less its access bits) must always match. Bytes
+    ''' 155, 156, 167 and the optional group are compared only when SetExtCsd flags them, and other
+    ''' bytes are never compared.
     ''' </summary>
     Private Function SetPartCofig_VerifyLast(ByVal ecsd As Byte()) As Boolean
         ReportOnceStart(Lang("正在校验", "Verify"), Lang("正在校验分区属性", "Verify eMMC Configuration") & CalcAdNo(Report2.Md) & " …")
