@@ -21,7 +21,6 @@ Namespace UP2013DLL
         Private mSelMd As Integer
         Private ReadOnly mCurPart(8) As Integer
         Private ReadOnly mRandom As New Random()
-        Public LibLoaded As Integer
 
 #Region "Chip files"
         ''' <summary>Folder of socket index i (0..8); its presence is a chip in the socket.</summary>
@@ -102,9 +101,9 @@ Namespace UP2013DLL
             Return fs
         End Function
 
-        ''' <summary>Reads len bytes at addr of socket i's current partition; False past its end.</summary>
-        Private Function ReadPart(ByVal i As Integer, ByVal addr As Long, ByVal len As Integer, ByRef dat() As Byte) As Boolean
-            Using fs As FileStream = OpenPart(i)
+        ''' <summary>Reads len bytes at addr of socket i's partition (its current one by default); False past its end.</summary>
+        Private Function ReadPart(ByVal i As Integer, ByVal addr As Long, ByVal len As Integer, ByRef dat() As Byte, Optional ByVal part As Integer = -1) As Boolean
+            Using fs As FileStream = OpenPart(i, part)
                 If addr < 0 OrElse addr + len > fs.Length Then Return False
                 ReDim dat(len - 1)
                 fs.Position = addr
@@ -139,15 +138,7 @@ Namespace UP2013DLL
 
         ''' <summary>Source of a write or verify: socket 9's USER area in CopyMode, else fs, zero-padded past its end.</summary>
         Private Function SourceBlock(ByVal fs As FileStream, ByVal srcAddr As Long, ByVal len As Integer, ByRef dat() As Byte) As Boolean
-            If CopyMode Then
-                Dim keep As Integer = mCurPart(8)
-                mCurPart(8) = 0
-                Try
-                    Return Present(8) AndAlso ReadPart(8, srcAddr, len, dat)
-                Finally
-                    mCurPart(8) = keep
-                End Try
-            End If
+            If CopyMode Then Return Present(8) AndAlso ReadPart(8, srcAddr, len, dat, 0)
             ReDim dat(len - 1)
             If srcAddr < fs.Length Then
                 fs.Position = srcAddr
@@ -243,11 +234,9 @@ Namespace UP2013DLL
         Public Sub LedMasterCard(ByVal on1 As Boolean, ByVal on2 As Boolean)
         End Sub
         Public Function dl(ByVal libNo As Integer) As gRes
-            LibLoaded = libNo
             Return gRes.OK
         End Function
         Public Function dlOne(ByVal libNo As Integer) As gRes
-            LibLoaded = libNo
             Return gRes.OK
         End Function
         ''' <summary>Port 9: mask of sockets stopped for low write speed; none here.</summary>

@@ -13,7 +13,7 @@ Public Class AutoTests
     End Sub
 
     Private Function ExtCsd(ByVal n As Integer) As Byte()
-        Return File.ReadAllBytes(Path.Combine(Base, "SIM", CStr(n), "EXT_CSD.bin"))
+        Return File.ReadAllBytes(ChipFile(n, "EXT_CSD"))
     End Function
 
     Private Sub AssertProgrammed(ByVal n As Integer)
@@ -32,10 +32,15 @@ Public Class AutoTests
         Assert.Contains("[HX Partition_MTK_SlcWrRel_Size]", AllText())
     End Sub
 
+    ''' <summary>Gives chip 2 a GPP2 size other than the configuration's.</summary>
+    Private Sub ConfigureChip2Otherwise()
+        Run("CheckId") : Reports.Clear()
+        WriteAt(ChipFile(2, "EXT_CSD"), 146, {5})
+    End Sub
+
     <Fact>
     Public Sub ChipConfiguredOtherwiseIsRejected()
-        Run("CheckId") : Reports.Clear()
-        WriteAt(Path.Combine(Base, "SIM", "2", "EXT_CSD.bin"), 146, {5})
+        ConfigureChip2Otherwise()
         Run("AutoProgram")
         Assert.Equal({1, 0}, Results().Take(2))
         Assert.Contains("EWED0140", AllText())
@@ -53,8 +58,7 @@ Public Class AutoTests
 
     <Fact>
     Public Sub ScanChipProgramsEveryConnectedChip()
-        Run("CheckId") : Reports.Clear()
-        WriteAt(Path.Combine(Base, "SIM", "2", "EXT_CSD.bin"), 146, {5})
+        ConfigureChip2Otherwise()
         Run("ScanChip")
         Assert.Equal({1, 0}, Results().Take(2))
         AssertProgrammed(1)

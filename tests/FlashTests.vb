@@ -16,7 +16,7 @@ Public Class FlashTests
         Assert.Equal(1, Results()(0))
         Assert.Equal(Data, ReadAt(Path.Combine(Opt.BufferPath, "Buffer0.buf"), &H100000, Data.Length))
         Assert.Equal("100000,0,100000,200000,0", File.ReadAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"))(1))
-        Assert.Equal(File.ReadAllBytes(Path.Combine(Base, "SIM", "1", "EXT_CSD.bin")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
+        Assert.Equal(File.ReadAllBytes(ChipFile(1, "EXT_CSD")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
         Assert.Contains("校验完成 USER", AllText())
     End Sub
 
@@ -69,7 +69,7 @@ Public Class FlashTests
         Run("CheckId") : Reports.Clear()
         WriteAt(Path.Combine(Opt.BufferPath, "Buffer1.buf"), 140, {&HD6})
         For n As Integer = 1 To 2
-            WriteAt(Path.Combine(Base, "SIM", CStr(n), "EXT_CSD.bin"), 140, {&HD6})
+            WriteAt(ChipFile(n, "EXT_CSD"), 140, {&HD6})
             WriteAt(ChipFile(n, "USER"), &H100000, Data)
             WriteAt(ChipFile(n, "BOOT1"), 0, Data.Take(&H80000).ToArray())
         Next

@@ -16,10 +16,16 @@ Public Class MasterTests
         Run("CheckId") : Reports.Clear()
         Dim target() As Byte = ModulePR_SLC_UD_GP_XCC_BMC.Get_CFG_ECSD_Cval(1)
         For Each i As Integer In {62, 162, 163, 167, 169, 171, 173, 177, 178, 179}.Concat(Enumerable.Range(136, 21))
-            WriteAt(Path.Combine(Base, "SIM", "9", "EXT_CSD.bin"), i, {target(i)})
+            WriteAt(ChipFile(9, "EXT_CSD"), i, {target(i)})
         Next
         WriteAt(ChipFile(9, "USER"), &H500000, Data)
         WriteAt(ChipFile(9, "BOOT1"), 0, Boot)
+    End Sub
+
+    Private Sub ScanMasterThenAddChips()
+        MakeMaster()
+        Run("ScanMaster") : Reports.Clear()
+        AddChip(1) : AddChip(2)
     End Sub
 
     Private Function Reported(ByVal oper As String) As String
@@ -48,7 +54,7 @@ Public Class MasterTests
         WaitFor(Function() Reports.Any(Function(r) r.Contains("//ScanMasterOk//")))
         Assert.Contains("++1//", Reported("ScanMasterOk"))
         Assert.Equal("500000,500000,500000,300000,0", File.ReadAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"))(1))
-        Assert.Equal(File.ReadAllBytes(Path.Combine(Base, "SIM", "9", "EXT_CSD.bin")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
+        Assert.Equal(File.ReadAllBytes(ChipFile(9, "EXT_CSD")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
         Assert.Equal(Boot, ReadAt(Path.Combine(Opt.BufferPath, "Buffer2.buf"), 0, Boot.Length))
         Assert.True(File.Exists(Path.Combine(Opt.BufferPath, "MasterNote.ini")))
         Assert.Contains("ProgramMode=2", File.ReadAllLines(IniFile))
@@ -59,11 +65,9 @@ Public Class MasterTests
 
     <Fact>
     Public Sub AutoProgramCopiesTheMasterAndRefusesASmallerChip()
-        MakeMaster()
-        Run("ScanMaster") : Reports.Clear()
-        AddChip(1) : AddChip(2)
+        ScanMasterThenAddChips()
         Run("CheckId") : Reports.Clear()
-        WriteAt(Path.Combine(Base, "SIM", "2", "EXT_CSD.bin"), 212, {0, 0, 2, 0})
+        WriteAt(ChipFile(2, "EXT_CSD"), 212, {0, 0, 2, 0})
         Run("AutoProgram")
         Assert.Equal({1, 0}, Results().Take(2))
         Assert.Contains("ERD11", AllText())
@@ -72,9 +76,7 @@ Public Class MasterTests
 
     <Fact>
     Public Sub ProgramFlashCopiesTheMaster()
-        MakeMaster()
-        Run("ScanMaster") : Reports.Clear()
-        AddChip(1) : AddChip(2)
+        ScanMasterThenAddChips()
         SaveSettings(Sub(ByRef a)
                          a.SetCfgMode = 1 : a.ProgramMode = ModuleApp.gProgramMode.CopyMaster
                          a.ProgramModeOnce = ModuleApp.gProgramMode.CopyMaster
