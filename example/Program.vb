@@ -5,14 +5,15 @@
 '''                                         VerifyFlash, AutoProgram, MassProgram, ScanChip,
 '''                                         CheckMaster, ScanMaster
 '''   Example Setting SHOWTYPE              the settings dialog (Setting, AutoProgram, MassProgram, ...)
-'''   Example UpdateAppDevOpt | ReportSetting
+'''   Example UpdateAppDevOpt               the host's update of the INI from Buffer1.buf, then its
+'''                                         ReportSetting on the same form
 ''' The base folder (INI\, SIM\, Buffer\) is GALNEVIA_BASE, else ./trybase.
 ''' </summary>
 Public Module Program
     Const AppName As String = "eMMC_Partition_MTK_SlcWrRel_Size_X4"
 
     Function Main(ByVal args() As String) As Integer
-        If args.Length = 0 Then Console.WriteLine("usage: Example OPERATION [CANCEL_AFTER_MS] | Setting SHOWTYPE | UpdateAppDevOpt | ReportSetting") : Return 2
+        If args.Length = 0 Then Console.WriteLine("usage: Example OPERATION [CANCEL_AFTER_MS] | Setting SHOWTYPE | UpdateAppDevOpt") : Return 2
         gcBasePath = Path.GetFullPath(If(Environment.GetEnvironmentVariable("GALNEVIA_BASE"), "trybase"))
         Dim dev As gDeviceStructure = NewDev()
         Dim opt As gOptionStructure = NewOpt()
@@ -23,7 +24,7 @@ Public Module Program
         If Not File.Exists(buffer0) Then File.WriteAllBytes(buffer0, New Byte() {})
 
         Select Case args(0)
-            Case "Setting", "UpdateAppDevOpt", "ReportSetting"
+            Case "Setting", "UpdateAppDevOpt"
                 Dim form As New GALNEVIA.FormSetting
                 AddHandler form.ReportApp, AddressOf Print
                 form.Dev = dev : form.Opt = opt : form.Master = False
@@ -31,7 +32,6 @@ Public Module Program
                 form.ShowType = If(args.Length > 1, args(1), "Setting")
                 If args(0) = "UpdateAppDevOpt" Then
                     form.UpdateAppDevOpt()
-                ElseIf args(0) = "ReportSetting" Then
                     form.ReportSetting()
                 Else
                     form.ShowDialog()
