@@ -726,6 +726,7 @@ Partial Class ClassFlash
         ' same bit while transferring.
         Report2.Md = 1 << 8
         Report2.MdStart = Report2.Md
+        Report2.TotalTimes = My.Computer.Clock.TickCount
         Dim ok As Boolean = True
 
         ok = CheckMasterSub()

@@ -38,7 +38,7 @@ Public Class MasterTests
     Public Sub CheckMasterWritesTheMastersIdsAndSums()
         MakeMaster()
         Run("CheckMaster")
-        Assert.Contains("检查母片信息完成 (#9=OK)", AllText())
+        Assert.Matches("检查母片信息完成 \(#9=OK\), 总耗时 \d\.\d\ds", AllText())
         Assert.Contains("CheckMasterOk", AllText())
         Dim ini() As String = File.ReadAllLines(Path.Combine(Opt.BufferPath, "MasterCid.ini"))
         Assert.Equal("[Master1]", ini(0))
