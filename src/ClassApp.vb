@@ -130,7 +130,7 @@ Public Class ClassApp
 
     Public WriteOnly Property StopByAuto() As Boolean
         Set(ByVal value As Boolean)
-            clsFlash.StopByAuto = True
+            clsFlash.StopByAuto = value
         End Set
     End Property
     Public ReadOnly Property GetStopByAuto() As Boolean

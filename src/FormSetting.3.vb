@@ -512,6 +512,7 @@ Partial Public Class FormSetting
     If mOpt.IdDevEmmc Is Nothing Then Exit Sub
     Dim sKey As String = ComboBoxStopIdm.Text
 
+    ComboBoxStopIdv.Items.Clear()
     For i As Integer = 0 To mOpt.IdDevEmmc.Length - 1
       ' Entries are "manufacturer,device" pairs; only entries with exactly two fields count. For
       ' example, "AA,BB" adds "BB" when "AA" is selected.
@@ -572,9 +573,11 @@ Partial Public Class FormSetting
     ' Pushes the reset mAppIni back into the controls.
     DisplayAppIni()
 
-    mSetCfgModeNum = mAppIni.SetCfgMode
-    mSetCfgEcsdVal = ModulePR_SLC_UD_GP_XCC_BMC.Get_CFG_ECSD_Cval(mSetCfgModeNum)
-    DisplayAppIni_eMMC_pSLC_UD_GP_XCC_BMC(mAppIni, mSetCfgEcsdVal, False)
+    If InStr(mAppName, "eMMC_pSLC_UD_GP_XCC_BMC") > 0 Then
+      mSetCfgModeNum = mAppIni.SetCfgMode
+      mSetCfgEcsdVal = ModulePR_SLC_UD_GP_XCC_BMC.Get_CFG_ECSD_Cval(mSetCfgModeNum)
+      DisplayAppIni_eMMC_pSLC_UD_GP_XCC_BMC(mAppIni, mSetCfgEcsdVal, False)
+    End If
 
     mBusy = False
   End Sub

@@ -338,7 +338,7 @@ Partial Public Class FormSetting
                     s = s & " [镜像未锁定, 可以更改算法设置] 已打开镜像：" & Path.GetFileName(mOpt.ImageName)
                 End If
             Else
-                If Path.GetExtension(mOpt.FileName(0)) = ".proj" Then 'UPDATE V3.0.255
+                If mOpt.FileName IsNot Nothing AndAlso Path.GetExtension(mOpt.FileName(0)) = ".proj" Then 'UPDATE V3.0.255
                     s = s & " [镜像未锁定, 慎重更改算法设置] 已打开V2工程：" & Path.GetFileName(mOpt.FileName(0))
                 Else 'UPDATE V3.0.255
                     'small ver
@@ -474,6 +474,12 @@ Partial Public Class FormSetting
             cmbSetEcsd162.Text = Hex00(ecsd(162))
             cmbSetEcsd156.Text = Hex00(ecsd(156)) 'UPDATE V3.0.201
             cmbSetEcsd62.Text = Hex00(ecsd(62))
+            '不需要设置的为false
+            For i As Integer = 0 To 511
+                If Not (i = 179 Or i = 177 Or i = 162) Then
+                    If ecsd(i) = 0 Then mAppIni.SetExtCsd(i) = False
+                End If
+            Next
             chkSetEcsd179.Checked = mAppIni.SetExtCsd(179)
             chkSetEcsd178.Checked = mAppIni.SetExtCsd(178)
             chkSetEcsd177.Checked = mAppIni.SetExtCsd(177)
@@ -484,13 +490,6 @@ Partial Public Class FormSetting
             chkSetEcsd162.Checked = mAppIni.SetExtCsd(162)
             chkSetEcsd156.Checked = mAppIni.SetExtCsd(156) 'UPDATE V3.0.201
             chkSetEcsd62.Checked = mAppIni.SetExtCsd(62)
-
-            '不需要设置的为false
-            For i As Integer = 0 To 511
-                If Not (i = 179 Or i = 177 Or i = 162) Then
-                    If ecsd(i) = 0 Then mAppIni.SetExtCsd(i) = False
-                End If
-            Next
 
             'ERROR CSD
             'UPDATE V3.0.250

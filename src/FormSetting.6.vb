@@ -83,10 +83,10 @@ Partial Public Class FormSetting
             mAppIni.UserAreaAddrStart = &H0
             ' The text is a hex sector count times 512-byte sectors, turned into an inclusive end
             ' address. Example: "1000" gives 0x1000 * 0x200 = 0x200000, stored as 0x1FFFFF. A
-            ' count of 0 or 1 gives 0 or 0x200, which is not decremented. Empty or non-hex text
-            ' makes CLng throw.
+            ' count of 0 gives 0, which is not decremented. Empty or non-hex text makes CLng
+            ' throw.
             mAppIni.UserAreaAddrEnd = CLng("&H" + TextBoxSizeUserSector.Text) * &H200
-            If mAppIni.UserAreaAddrEnd > &H200 Then mAppIni.UserAreaAddrEnd -= 1
+            If mAppIni.UserAreaAddrEnd >= &H200 Then mAppIni.UserAreaAddrEnd -= 1
 
         Else
             ' In this branch only the Once fields below are written. AutoErase, Program, EraseLast
@@ -128,7 +128,7 @@ Partial Public Class FormSetting
             mAppIni.UserAreaAllOnce = RadioButtonUserAreaAll.Checked
             mAppIni.UserAreaAddrStartOnce = &H0
             mAppIni.UserAreaAddrEndOnce = CLng("&H" + TextBoxSizeUserSector.Text) * &H200
-            If mAppIni.UserAreaAddrEndOnce > &H200 Then mAppIni.UserAreaAddrEndOnce -= 1
+            If mAppIni.UserAreaAddrEndOnce >= &H200 Then mAppIni.UserAreaAddrEndOnce -= 1
         End If
 
         mAppIni.StopBySize = CheckBoxStopBySize.Checked
@@ -312,8 +312,12 @@ Partial Public Class FormSetting
         My.Computer.FileSystem.WriteAllBytes(FileDataBuf1, mByte, False)
 
         ' Adding 1 turns the inclusive end address back into a byte count, e.g. 0x1FFFFF + 1 =
-        ' 0x200000. This always reads UserAreaAddrEnd, whichever branch ran above.
-        mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEnd + 1
+        ' 0x200000. It reads the end address of the branch that ran above.
+        If InStr(mShowType, "MassProgram") > 0 Or InStr(mShowType, "AutoProgram") > 0 Or InStr(mShowType, "Setting") > 0 Then
+            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEnd + 1
+        Else
+            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEndOnce + 1
+        End If
 
         mAppIni.ProgramDataZero = False
         ' ProgramDataZero is always saved as False; only its size index comes from the form.

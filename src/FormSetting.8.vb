@@ -103,7 +103,7 @@ Partial Public Class FormSetting
                 ' Sizes are decimal KB, while cmbSetEcsd226 and cmbSetEcsd168 are parsed as hex.
                 ' The ElseIf chain reports one boot or RPMB problem at a time, limits before
                 ' multiples: 4096 KB passes, 4100 KB fails the 512 KB rule.
-                If CLng(ComboBoxSetBootSizeValue.Text) > 32640 Or CInt("&H" + cmbSetEcsd226.Text) > &HF0 Then
+                If CLng(ComboBoxSetBootSizeValue.Text) > 32640 Or CInt("&H" + cmbSetEcsd226.Text) > &HFF Then
                     s = """" & LabelSetBootSizeValue.Text & " = " & ComboBoxSetBootSizeValue.Text & """" & vbCrLf
                     s = s & "BOOT分区容量最大是""32640KB""，设置的BOOT分区容量已超限！" & vbCrLf & _
                         "请重新填写 """ & LabelSetBootSizeValue.Text & """ ..."
@@ -324,10 +324,12 @@ Partial Public Class FormSetting
             ss12(j) += "强制设置分区锁定功能！该位为OTP一次性写入，写入后不能修改所有分区容量；由于部分芯片特性，该值可能不可以设置 (EXT_CSD[155]=0x01)，但不影响芯片正常功能，建议不勾选，或者根据方案核对是否勾选"
             j = j + 1
             '
-            blnChk(j) = True
-            ss11(j) = chkSetEcsd140.Text
-            ss12(j) = "已经选择[" & chkSetEcsd140.Text & " = " & txtSetExtCsd140Len3.Text & " = " & txtSetExtCsd140Len3.Text & "]！将按此设置值一次性设置 USER Area 为 SLC Mode."
-            j = j + 1
+            If mAppIni.SetSlc = True Then
+                blnChk(j) = True
+                ss11(j) = chkSetEcsd140.Text
+                ss12(j) = "已经选择[" & chkSetEcsd140.Text & " = " & txtSetExtCsd140Len3.Text & " = " & txtSetExtCsd140Len3.Text & "]！将按此设置值一次性设置 USER Area 为 SLC Mode."
+                j = j + 1
+            End If
             i = 136
             ' Stops at the first non-zero byte in 136 to 142. i reaches 143 only when all seven
             ' are zero.
@@ -378,8 +380,8 @@ Partial Public Class FormSetting
                         mRep.Info += "    选择=" & blnChk(i) & ", 名称=" & ss11(i) & ", 说明=" & ss12(i) & vbCrLf
                     Next
                     mRep.Oper = "Nornal"
-                    ' Drops the final vbCrLf. The loop always adds at least the 155 and 140 rows,
-                    ' so Info is longer than two characters here.
+                    ' Drops the final vbCrLf. The loop always adds at least the 155 row, so Info
+                    ' is longer than two characters here.
                     mRep.Info = Strings.Left(mRep.Info, mRep.Info.Length - 2)
                     ' Only Mass runs copy the summary into mRep.Log.
                     If InStr(mShowType, "Mass") > 0 Then

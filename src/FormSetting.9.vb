@@ -31,7 +31,7 @@ Partial Public Class FormSetting
         End If
 
         mInfo &= "    " & "擦除=" & mAppIni.AutoErase & ", 擦除次数=" & mAppIni.EraseTimes & vbCrLf
-        If mAppIni.AutoErase Then mInfo &= "        " & "擦除后查空=" & mAppIni.Blank & ", 查空容量=" & ComboBoxEraseBlankSize.Text & vbCrLf
+        If mAppIni.AutoErase Then mInfo &= "        " & "擦除后查空=" & mAppIni.EraseBlank & ", 查空容量=" & ComboBoxEraseBlankSize.Text & vbCrLf
         mInfo &= "    " & "编程=" & mAppIni.Program & vbCrLf
         ' ProgramVerify False is reported as CRC verification, not as no verification.
         If mAppIni.ProgramVerify Then

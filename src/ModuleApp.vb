@@ -219,14 +219,14 @@ Module ModuleApp
     End Structure
     ''' <summary>
     ''' Returns the text after "=" for the first line whose key matches exactly, or "0" when no line
-    ''' matches. Section headers split into fewer than two parts and are skipped. A value that
-    ''' itself contains "=" splits into more than two parts, so it also reads as "0".
+    ''' matches. Section headers split into fewer than two parts and are skipped. A value may itself
+    ''' contain "=", as only the first one splits the line.
     ''' </summary>
     Private Function GetS(ByVal key As String, ByVal s() As String) As String
         Dim sp() As String
         Dim i As Integer
         For i = 0 To s.Length - 1
-            sp = Split(s(i), "=")
+            sp = Split(s(i), "=", 2)
             If sp.Length = 2 Then
                 If key = sp(0) Then
                     Return sp(1)
@@ -696,7 +696,7 @@ Module ModuleApp
                 Next
             Else
                 For i = 0 To 3
-                    a.SetGppSize(i) = GetS("SetPsa", buf) : a.SetGppSizeValue(i) = 16 : a.SetGppAttr(i) = 0 : a.SetGppSlc(i) = False : a.SetGppWrRel(i) = False
+                    a.SetGppSize(i) = a.SetExtCsd(143 + 3 * i) : a.SetGppSizeValue(i) = 16 : a.SetGppAttr(i) = 0 : a.SetGppSlc(i) = False : a.SetGppWrRel(i) = False
                 Next
             End If
 
@@ -817,7 +817,7 @@ Module ModuleApp
                 a.SetSlc = True : a.SetSlcMode = 1 : a.SetSlcSize = 3760
                 'Gpp1 Gpp2 Gpp3 Gpp4：不启用
                 a.SetGppSize(0) = True : a.SetGppSizeValue(0) = 3752 : a.SetGppAttr(0) = 0 : a.SetGppSlc(0) = True : a.SetGppWrRel(0) = False
-                a.SetGppSize(1) = False : a.SetGppSizeValue(1) = 0 : a.SetGppSize(0) = False : a.SetGppSizeValue(2) = 0 : a.SetGppSize(0) = False : a.SetGppSizeValue(3) = 0
+                a.SetGppSize(1) = False : a.SetGppSizeValue(1) = 0 : a.SetGppSize(2) = False : a.SetGppSizeValue(2) = 0 : a.SetGppSize(3) = False : a.SetGppSizeValue(3) = 0
                 a.SetGppSlc(1) = True : a.SetGppSlc(2) = True : a.SetGppSlc(3) = True
                 '2022-05-31 MTK
                 a.StopByOtp166 = True : a.StopByOtp166Value = &H15
@@ -965,7 +965,8 @@ Module ModuleApp
                     If i = 0 Then
                         ' Start in sectors; for example, "8000" gives 32,768 / 512 = 64.
                         datasize(0) = CLng("&h" & bufT(0)) \ 512
-                    ElseIf i = len - 1 Then
+                    End If
+                    If i = len - 1 Then
                         ' End of the last entry in sectors. For example, start "100000" and length
                         ' "40000" give (1,048,576 + 262,144) / 512 = 2560.
                         datasize(1) = (CLng("&h" & bufT(0)) + CLng("&h" & bufT(3))) \ 512

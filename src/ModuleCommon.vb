@@ -386,7 +386,7 @@ Module ModuleCommon
     ''' <summary>
     ''' Returns bit i of the low 8 bits at index i, as the Byte overload does.
     ''' </summary>
-    Friend Function ByteToBits(ByVal data As Integer, ByVal reStr As String) As Byte()
+    Friend Function ByteToBits(ByVal data As Integer, ByRef reStr As String) As Byte()
         Dim bi(7) As Byte
         Dim i As Integer, b As Integer
         b = data

@@ -105,6 +105,7 @@ Module ModuleOption
             fileList = Split(File, "\")
             If UCase(IO.Path.GetFileName(File)) = "BUFFER0.PAR" Then
                 fileText = IO.File.ReadAllLines(File)
+                If fileText.Length = 0 Then Continue For
                 fileVal = Split(fileText(0), ",")
                 If fileVal.Length <> 5 Then Continue For
                 If fileVal(2) <> "ScanMaster" Then Continue For

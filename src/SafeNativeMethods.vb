@@ -36,7 +36,7 @@ Friend NotInheritable Class SafeNativeMethods
             ByRef lpFreeBytesAvailableToCaller As Int64, _
             ByRef lpTotalNumberOfBytes As Int64, _
             ByRef lpTotalNumberOfFreeBytes As Int64 _
-            ) As Int64
+            ) As Int32
     End Function
 
     ''' <summary>

@@ -54,9 +54,13 @@ Public Class FormSettingTests
 
     <Fact>
     Public Sub OpeningShowsTheSavedSettingsAndTheAboutUntilAgreed()
-        SaveSettings(Sub(ByRef a) a.Verify = False)
+        SaveSettings(Sub(ByRef a)
+                         a.Verify = False : a.SecureErase = True
+                     End Sub)
+        Opt.FileName = Nothing
         Open("Setting")
         Assert.False(Read(Function() Form.CheckBoxVerify.Checked))
+        Assert.True(Read(Function() Form.CheckBoxSecureErase.Checked))
         Assert.Contains("eMMC_Partition_MTK_SlcWrRel_Size_X4 (V3.2.06.01)", Read(Function() Form.txtAbout.Text))
         Form.BeginInvoke(New Action(Sub() Form.TabControlAlgo.SelectTab(1)))
         Answer(Of FormMsgBox)(False)
@@ -104,6 +108,15 @@ Public Class FormSettingTests
     End Sub
 
     <Fact>
+    Public Sub OkFromAOneTimeOperationSetsItsUserAreaSize()
+        Open("ReadFlash")
+        Form.Invoke(Sub() Form.TextBoxSizeUserSector.Text = "4000")
+        Press(Form.ButtonOk)
+        WaitFor(Function() Reports.Any(Function(r) r.Contains("by press [Ok] button")))
+        Assert.Equal(&H800000L, Opt.SelectAreaSize(0))
+    End Sub
+
+    <Fact>
     Public Sub CancelWritesNothing()
         Open("CheckId")
         Form.Invoke(Sub() Form.CheckBoxVerify.Checked = False)
@@ -147,6 +160,9 @@ Public Class FormSettingTests
     <Fact>
     Public Sub HostCallsWorkWithoutShowingTheDialog()
         Opt.SelectAreaSize(0) = &H800000
+        SaveSettings(Sub(ByRef b)
+                         b.AutoErase = True : b.Blank = True : b.EraseBlank = False
+                     End Sub)
         Dim ecsd(511) As Byte
         ecsd(162) = 2 : ecsd(163) = 1
         File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf"), ecsd)
@@ -159,5 +175,6 @@ Public Class FormSettingTests
         Assert.Equal(&H7FFFFFL, a.UserAreaAddrEnd)
         f.ReportSetting()
         Assert.Contains("eMMC_Partition_MTK_SlcWrRel_Size_X4 (V3.2.06.01)", AllText())
+        Assert.Contains("擦除后查空=False", AllText())
     End Sub
 End Class

@@ -6,7 +6,7 @@ Public Class ModuleAppTests
         SaveSettings(Sub(ByRef a)
                          a.BlankErase = False : a.EraseTimes = 3 : a.AdNoOnce = 2
                          a.SelectAreaOnce(2) = True : a.UserAreaAddrEnd = &H3FFFFF
-                         a.SetExtCsd(162) = True : a.StopIdv = "454D4D433634"
+                         a.SetExtCsd(162) = True : a.StopIdv = "454D4D433634" : a.MasterName = "A=B"
                      End Sub)
         Dim b As New AppIniStructure
         Assert.True(ModuleApp.ReadAppIni(False, b, Dev, Opt, IniFile))
@@ -17,6 +17,7 @@ Public Class ModuleAppTests
         Assert.Equal(&H3FFFFFL, b.UserAreaAddrEnd)
         Assert.True(b.SetExtCsd(162))
         Assert.Equal("454D4D433634", b.StopIdv)
+        Assert.Equal("A=B", b.MasterName)
     End Sub
 
     <Fact>
@@ -40,6 +41,9 @@ Public Class ModuleAppTests
         Assert.True(ModuleApp.GetUserDataSizeByCalcPar(fn, size, sum))
         Assert.Equal({0L, &H240000L \ 512, &H140000L \ 512, 0L}, size)
         Assert.Equal("30", sum)
+        File.WriteAllLines(fn, {"EMMC,EMMC_128MB,Read,X,10", "200000,0,200000,40000,10"})
+        Assert.True(ModuleApp.GetUserDataSizeByCalcPar(fn, size, sum))
+        Assert.Equal({&H200000L \ 512, &H240000L \ 512, &H40000L \ 512, 0L}, size)
     End Sub
 
     <Theory>
