@@ -298,14 +298,14 @@ Partial Friend Class ClassFlash
                     Report2.Md = Report2.Md And (255 - adp)
                     Continue For
                 End If
-                buf(0) = buf(0) Xor 16
+                buf(0) = buf(0) Or 16
             Else
                 If (buf(0) And 2) = 0 Then
                     ReportError(ad, "Set Error", "Set PSA Error(EPSR1018)！" & Lang("检测到芯片不支持 PSA Auto mode", "Detected device not supported PSA Auto mode then not be set."))
                     Report2.Md = Report2.Md And (255 - adp)
                     Continue For
                 End If
-                buf(0) = buf(0) Xor (16 Or 32) 'PSA Auto mode
+                buf(0) = buf(0) Or (16 Or 32) 'PSA Auto mode
             End If
 
             ' Each site is selected alone before its writes.
@@ -445,7 +445,7 @@ Partial Friend Class ClassFlash
             Return False
         End If
 
-        Dll.EmmcSetMd(mDev.Md)
+        Dll.EmmcSetMd(Report2.Md)
         ReportSuccess("Set PSA", "Set devices been ready to write and verify data of pre-soldering" & CalcAdNo(Report2.Md))
         Return True
     End Function
@@ -499,7 +499,7 @@ Partial Friend Class ClassFlash
             ReportError(Lang("编程错误", "Program Error"), Lang("设置器件错误[EPSP8133]！", "Set Device Error[EPSP8133]！"))
             Return False
         End If
-        Dll.EmmcSetMd(mDev.Md)
+        Dll.EmmcSetMd(Report2.Md)
         ReportAlarmMass("Device been Set PSA To PRE_SOLDERING_POST_WRITES" & CalcAdNo(Report2.Md) & ". Next Step Is device soldered On host platform")
         ReportSuccess("Set PSA", "Device been Set PSA to PRE_SOLDERING_POST_WRITES" & CalcAdNo(Report2.Md) & ". Next step is device soldered on host platform")
 

@@ -403,6 +403,7 @@ Partial Friend Class ClassFlash
             Ok = EraseEmmcArea(0)
             If Not Ok Then Continue For
         Next
+        If Not Ok Then Return False
         ''
         ciSizeLen = ciSizeLen \ 2 ^ 20
 
@@ -503,9 +504,10 @@ Partial Friend Class ClassFlash
                                     Dim s2 As UInteger
                                     ' The buffer text must be hex, or CUInt throws and the Catch
                                     ' fails all ports. Item 5 is derived as item 3 plus this
-                                    ' chip's sum when item 5 has no value of its own.
+                                    ' chip's sum, wrapped to 32 bits, when item 5 has no value of
+                                    ' its own.
                                     s1 = CUInt("&H" & cBuffer(3))
-                                    s2 = s1 + sgNum
+                                    s2 = CUInt((CULng(s1) + sgNum) And &HFFFFFFFFUL)
                                     Chk(0) = (s2 And 4278190080) \ &H1000000
                                     Chk(1) = (s2 And 16711680) \ &H10000
                                     Chk(2) = (s2 And 65280) \ &H100

@@ -184,6 +184,11 @@ Partial Friend Class ClassFlash
             tempReport = Dll.EmmcSetMd(m)
 
             tempReport = Access.EmmcReadExtCsd(i, BackExtCsd)
+            If tempReport <> gRes.Pass Then
+                Report2.Md = Report2.Md And (255 - m)
+                ReportError(i, Lang("读取错误", "Read Error"), Lang("读取分区属性错误", "Read Part-Config Error"))
+                Continue For
+            End If
             For byt = 0 To 511
                 Select Case byt
                     Case 136 To 156, 167
@@ -234,10 +239,14 @@ Partial Friend Class ClassFlash
 
             tempReport = Dll.EmmcSetMd(m)
             tempReport = Access.EmmcReadExtCsd(i, BackExtCsd)
+            If tempReport <> gRes.Pass Then
+                Report2.Md = Report2.Md And (255 - m)
+                ReportError(i, Lang("读取错误", "Read Error"), Lang("读取分区属性错误", "Read Part-Config Error"))
+                Continue For
+            End If
 
             ' cfgStr lists the target values, not the ones read back, so it needs building only
-            ' once. It restarts for each socket until some socket passes every byte, and a failing
-            ' socket resets the flag.
+            ' once. It restarts for each socket until some socket passes every byte.
             If isOnceVerifyCfgStr = 0 Then
                 cfgStr = ""
             End If
@@ -248,7 +257,6 @@ Partial Friend Class ClassFlash
                             Report2.Md = Report2.Md And (255 - m)
                             errStr = "[EVED0140]! 读取到非设置值EXT_CSD[" & byt + 2 & ":" & byt & "]=" & Hex(BackExtCsd(byt + 2)) & Hex(BackExtCsd(byt + 1)) & Hex(BackExtCsd(byt))
                             ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & errStr)
-                            isOnceVerifyCfgStr = 0
                             ' Jumping to verify_next leaves byt below 512, which marks the socket
                             ' as failed there.
                             GoTo verify_next
@@ -263,7 +271,6 @@ Partial Friend Class ClassFlash
                                 Report2.Md = Report2.Md And (255 - m)
                                 errStr = "[EVED0155]! 读取到非设置值EXT_CSD[" & byt & "]=" & Hex(BackExtCsd(byt))
                                 ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & errStr)
-                                isOnceVerifyCfgStr = 0
                                 GoTo verify_next
                             End If
                         End If
@@ -276,7 +283,6 @@ Partial Friend Class ClassFlash
                                 Report2.Md = Report2.Md And (255 - m)
                                 errStr = "[EVED0162]! 读取到非设置值EXT_CSD[" & byt & "]=" & Hex(BackExtCsd(byt))
                                 ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & errStr)
-                                isOnceVerifyCfgStr = 0
                                 GoTo verify_next
                             End If
                         End If
@@ -291,7 +297,6 @@ Partial Friend Class ClassFlash
                             Report2.Md = Report2.Md And (255 - m)
                             errStr = "[EVED0179]! 读取到非设置值EXT_CSD[" & byt & "]=" & Hex(BackExtCsd(byt))
                             ReportError(i, Lang("校验错误", "Verify Error"), Lang("校验分区属性错误", "Verify Part-Config Error") & errStr)
-                            isOnceVerifyCfgStr = 0
                             GoTo verify_next
                         Else
                             If isOnceVerifyCfgStr = 0 Then

@@ -422,13 +422,13 @@ Partial Friend Class ClassFlash
                 Continue For
             End If
 
-            Dll.EmmcWriteExtCsd(136, 0)
-            Dll.EmmcWriteExtCsd(137, 0)
-            Dll.EmmcWriteExtCsd(138, 0)
-            Dll.EmmcWriteExtCsd(139, 0)
-            lRes = Dll.EmmcWriteExtCsd(140, buf(140))
-            lRes = Dll.EmmcWriteExtCsd(141, buf(141))
-            lRes = Dll.EmmcWriteExtCsd(142, buf(142))
+            lRes = Dll.EmmcWriteExtCsd(136, 0)
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(137, 0)
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(138, 0)
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(139, 0)
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(140, buf(140))
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(141, buf(141))
+            If lRes = gRes.Pass Then lRes = Dll.EmmcWriteExtCsd(142, buf(142))
             If lRes <> gRes.Pass Then
                 ReportError(m, "设置错误", "设置分区属性错误在 SLC & WR_REL_SET [ESLR142]")
                 Report2.Md = Report2.Md And (255 - d)

@@ -98,7 +98,7 @@ Partial Class ClassFlash
                 ' Dividing by the chip's [224] and [221] turns 512 KB units into a group count,
                 ' e.g. 2048 \ 1 \ 16 = 128. Integer division rounds down, and a 0 in either byte
                 ' raises a division error.
-                n = n \ _extCsd(slcAddr + 224) \ _extCsd(slcAddr + 221)
+                n = mAppIni.SetSlcSize * 2 \ _extCsd(slcAddr + 224) \ _extCsd(slcAddr + 221)
                 ' The count is split little-endian into three bytes, e.g. 128 gives [140]=0x80,
                 ' [141]=0, [142]=0; only the low 24 bits are kept.
                 ecsd(140) = n Mod 256
@@ -152,19 +152,24 @@ Partial Class ClassFlash
                 For v = 140 To 142
                     ecsd(v) = _extCsd(id * 512 + v + 17)
                 Next
+            ElseIf mAppIni.SetSlcMode = 2 Then
+                n = mAppIni.SetSlcSize * 2 \ _extCsd(id * 512 + 224) \ _extCsd(id * 512 + 221)
+                ecsd(140) = n Mod 256
+                ecsd(141) = (n Mod 65536) \ 256
+                ecsd(142) = (n Mod 16777216) \ 65536
             End If
 
             res = Dll.EmmcSetMd(md)
             ' ERASE_GROUP_DEF=1 is written first so that the size in 142:140 is counted in
             ' high-capacity groups, the unit the mode 2 calculation produces.
             res = Dll.EmmcWriteExtCsd(175, 1)
-            Dll.EmmcWriteExtCsd(136, 0)
-            Dll.EmmcWriteExtCsd(137, 0)
-            Dll.EmmcWriteExtCsd(138, 0)
-            Dll.EmmcWriteExtCsd(139, 0)
-            Dll.EmmcWriteExtCsd(140, ecsd(140))
-            Dll.EmmcWriteExtCsd(141, ecsd(141))
-            Dll.EmmcWriteExtCsd(142, ecsd(142))
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(136, 0)
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(137, 0)
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(138, 0)
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(139, 0)
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(140, ecsd(140))
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(141, ecsd(141))
+            If res = gRes.Pass Then res = Dll.EmmcWriteExtCsd(142, ecsd(142))
             If res <> gRes.Pass Then
                 ReportError(id, "设置错误", "设置分区属性错误在 SLC [ESLC142]")
                 Report2.Md = Report2.Md And (&HFF - md)
@@ -402,9 +407,9 @@ Partial Class ClassFlash
             End If
 
             ' 判断容量，超过设置不再设置
-            If mAppIni.SetPsaSize = 0 Then
+            If mAppIni.SetPsaSize <> 0 Then
                 Dim ln As Long
-                ln = _extCsd(id * 512 + 21) * 16777216 + _extCsd(id * 512 + 20) * 65536 + _extCsd(id * 512 + 19) * 256 + _extCsd(id * 512 + 18) * 16777216
+                ln = _extCsd(id * 512 + 21) * 16777216 + _extCsd(id * 512 + 20) * 65536 + _extCsd(id * 512 + 19) * 256 + _extCsd(id * 512 + 18)
                 If ln < mAppIni.SetPsaSize \ 512 Then
                     ReportError(id, "", "PSA设置容量超过芯片最大值, 不能继续(ESP02)")
                     Report2.Md = Report2.Md And (&HFF - md)
@@ -472,7 +477,7 @@ Partial Class ClassFlash
             If (psar(17) And &H10) = 0 Then chk = True
             If psar(133) <> &H1 Then chk = True
             For i = 0 To 3
-                If psar(18 + i) <> psa(i) Then
+                If psar(22 + i) <> psa(i) Then
                     chk = True
                     Exit For
                 End If
@@ -529,7 +534,7 @@ Partial Class ClassFlash
             Dim psa1() As Byte
 
             ' 判断容量，超过设置不再设置
-            If mAppIni.SetPsaSize = 0 Then
+            If mAppIni.SetPsaSize <> 0 Then
                 Dim ln As Long
                 ln = _extCsd(id * 512 + 21) * &H1000000 + _extCsd(id * 512 + 20) * 65536 + _extCsd(id * 512 + 19) * 256 + _extCsd(id * 512 + 18)
                 If ln < mAppIni.SetPsaSize \ 512 Then
@@ -643,7 +648,7 @@ Partial Class ClassFlash
                 Dll.EmmcSetMd(md)
                 ' k counts progress for the error text: k = 2 means writing 2 to [133] failed, k =
                 ' 3 means writing 0 failed.
-                k = k + 1
+                k = 1
                 res = Dll.EmmcWriteExtCsd(133, 2)
                 k = k + 1
                 If res = gRes.Pass Then

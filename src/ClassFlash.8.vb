@@ -184,6 +184,7 @@ Partial Friend Class ClassFlash
                     form.YesNo = True
                     form.ListVisible = False
                     form.ShowDialog()
+                    form.Dispose()
                     If form.No Then
                         ReportSuccess("", "用户选择当前母片分区表, 信息如下：")
                         ReportAlarm(masterInfoTime, False)
@@ -223,6 +224,7 @@ Partial Friend Class ClassFlash
                         form.YesNo = True
                         form.ListVisible = False
                         form.ShowDialog()
+                        form.Dispose()
                         If form.No Then
                             If Not ModuleOption.OpenMasterPar(mOpt.BufferPath, pathName2 & filename(0)) Then
                                 ReportError("", "更新分区表错误")
@@ -320,13 +322,14 @@ Partial Friend Class ClassFlash
             parinfo1(5) = Hex(mAreaSize(8, 0))
             parinfo1(6) = Hex(mAreaSize(8, 2))
             parinfo1(7) = Hex(mAreaSize(8, 4))
-            If mAppIni.UserAreaAll Then
-                ' Integer MB. For example, UserAreaAddrEnd &H3FFFFFFF gives 1024MB.
+            ' The scan used the one-time user-area settings.
+            If mAppIni.UserAreaAllOnce Then
+                ' Integer MB. For example, UserAreaAddrEndOnce &H3FFFFFFF gives 1024MB.
                 parinfo1(8) = "分析器件容量 " & CInt(mAreaSize(8, 0) \ (1024 * 1024)).ToString & "MB"
                 parinfo1(0) = "当前分区表"
             Else
-                parinfo1(8) = "分析用户指定容量 " & CInt((mAppIni.UserAreaAddrEnd + 1) \ (1024 * 1024)).ToString & "MB（可能分析不全面）"
-                parinfo1(0) = "当前分区表（指定容量" & CInt((mAppIni.UserAreaAddrEnd + 1) \ (1024 * 1024)).ToString & "MB)"
+                parinfo1(8) = "分析用户指定容量 " & CInt((mAppIni.UserAreaAddrEndOnce + 1) \ (1024 * 1024)).ToString & "MB（可能分析不全面）"
+                parinfo1(0) = "当前分区表（指定容量" & CInt((mAppIni.UserAreaAddrEndOnce + 1) \ (1024 * 1024)).ToString & "MB)"
             End If
             System.IO.File.WriteAllLines(mOpt.BufferPath & "\MasterNote.ini", parinfo1)
             mOpt.FileName = New String(4) {}
