@@ -282,6 +282,8 @@ Partial Friend Class ClassFlash
         If isCancel(u) Then Return False
         If Not eMmcSelectArea(0, Report2.Md) Then Return False
         Dim buf() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
+        ' A shorter buffer file is padded with zeros, as VerifyExtCSD does.
+        ReDim Preserve buf(511)
 
         Dim ers As Integer
         Dim md As Integer

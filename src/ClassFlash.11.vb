@@ -315,7 +315,7 @@ Partial Class ClassFlash
             Dim VerifySize As Long = 0
 
             '循环编程
-            For add As Long = 0 To UserSize Step BlockSizeZero
+            For add As Long = 0 To UserSize - 1 Step BlockSizeZero
                 Dim ckEd As Long
                 Dim vsize As Long
                 Dim CardAddrBegin As Long = add
@@ -469,7 +469,7 @@ Partial Class ClassFlash
             res = ModuleDLL.gRes.Ok
             Dim ComplateSize As Long = 0
             Dim VerifySize As Long = 0
-            For add As Long = 0 To UserSize Step BlockSizeZero
+            For add As Long = 0 To UserSize - 1 Step BlockSizeZero
                 Dim CardAddrBegin As Long = add
 
                 Dim CardAddrEnd As Long = CardAddrBegin + BlockSize - 1

@@ -244,7 +244,7 @@ SkipLoop:
                     End If
                 Loop
             ElseIf mOpt.StartByWait And mOpt.StartByWaitTimes = 0 Then
-                If mCancel = False Then
+                If mCancel Then
                     Report2.Md = 0
                     Return False
                 Else
@@ -610,7 +610,7 @@ SkipLoop:
             copyMode = False
             If mAppIni.ProgramMode <> ModuleApp.gProgramMode.Normal Then copyMode = True
             mCanHighSpeed = mAppIni.ProgramSpeed > 0
-            res = CheckDevice(True, copyMode, False, False)
+            If res Then res = CheckDevice(True, copyMode, False, False)
 
             If res And Report2.Md > 0 Then resCode = Dll.PowerOn0Ms(Report2.Md, False, nCurrSav, nVoltSav)
             If res Then

@@ -259,9 +259,9 @@ Partial Friend Class ClassFlash
     ''' </summary>
     Friend Function CheckDiskFreeSpace(ByVal savePath As String, ByVal needSize As Long) As Boolean
         Try
-            ' FileInfo.Length throws when buffer0.buf does not exist. The Catch then shows a
-            ' message box and returns False.
-            Dim buf0Size As Long = My.Computer.FileSystem.GetFileInfo(mOpt.BufferPath & "\Buffer0.buf").Length
+            ' A missing buffer0.buf frees nothing.
+            Dim buf0 As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(mOpt.BufferPath & "\Buffer0.buf")
+            Dim buf0Size As Long = If(buf0.Exists, buf0.Length, 0)
             Dim driveReady As IO.DriveInfo() = IO.DriveInfo.GetDrives
             ' The root compare ignores case. A path whose root matches no drive, such as a UNC
             ' path, falls through to True.

@@ -424,7 +424,7 @@ Partial Class ClassFlash
                 Continue For
             End If
 
-            If InStr("eMMC_Partition_MTK_SlcWrRel_Size_X4", "eMMC_pSLC_UD_GP_XCC_BMC") > 0 Then
+            If InStr(gcAppName, "eMMC_pSLC_UD_GP_XCC_BMC") > 0 Then
                 Dim ib As Integer
                 For ib = 0 To 31
                     If mAppIni.StopByExtCsd(ib) > 0 And mAppIni.StopByExtCsd(ib) < 512 Then

@@ -182,18 +182,19 @@ Partial Friend Class ClassFlash
             Dim buff() As Byte = New Byte(511) {}
             For i As Integer = 0 To 3
                 Dim buf As String = mOpt.BufferPath & "\Buffer" & i.ToString & ".buf"
-                Dim fs As New FileStream(buf, FileMode.OpenOrCreate, FileAccess.Write)
-                ' Setting the length to 0 first drops the old content before the new length is
-                ' set.
-                fs.SetLength(0)
-                If i = 0 Then
-                    ' buffer0 gets 1 MiB and buffers 1 to 3 get 512 bytes.
-                    fs.SetLength(1048576)    '文件长度确定为1M的倍数
-                Else
-                    fs.SetLength(512)   '文件长度确定为512的倍数
-                End If
-                fs.Flush()
-                fs.Close()
+                Using fs As New FileStream(buf, FileMode.OpenOrCreate, FileAccess.Write)
+                    ' Setting the length to 0 first drops the old content before the new length is
+                    ' set.
+                    fs.SetLength(0)
+                    If i = 0 Then
+                        ' buffer0 gets 1 MiB and buffers 1 to 3 get 512 bytes.
+                        fs.SetLength(1048576)    '文件长度确定为1M的倍数
+                    Else
+                        fs.SetLength(512)   '文件长度确定为512的倍数
+                    End If
+                    fs.Flush()
+                    fs.Close()
+                End Using
             Next
             Return True
         Catch ex As Exception
@@ -309,7 +310,7 @@ Partial Friend Class ClassFlash
                 '按1M的页检查有效数据
                 If pageMask > 0 Then '有效页存在
                     Dim i As Integer = 0
-                    Do Until i > 15
+                    Do Until i > 15 Or i * 1048576 >= sizeBlock
                         If (pageMask And CInt(2 ^ i)) > 0 Then
                             ' Bit i of pageMask marks the i-th 1 MiB page of this block as holding
                             ' data, so at most 16 MiB per block is checked. A last page cut short
@@ -329,7 +330,7 @@ Partial Friend Class ClassFlash
                                 AreaNu(BlockCount) = PararaOffset   '这一行数据，是一行，
                                 ParOffset(BlockCount) = PararaOffset
                                 FileOffset(BlockCount) = FileSumLen
-                                FileSumLen = FileSumLen + BlockValidLen
+                                FileSumLen = FileSumLen + ValidSumLen
                                 BlockValidLen = 0
                                 DataLen(BlockCount) = ValidSumLen
                                 ExtColNo(BlockCount) = 0
@@ -350,7 +351,7 @@ Partial Friend Class ClassFlash
                         i += 1
                     Loop
                     ' A run that reaches a full block is stored now and the next run starts after
-                    ' this block. The file offset then advances by one whole block.
+                    ' this block. The file offset then advances by the run's length.
                     If ValidSumLen >= BlockLen Then
                         '保存此行数据， 再准备新的一行，
                         AreaNu(BlockCount) = PararaOffset   '这一行数据，是一行，
@@ -361,7 +362,7 @@ Partial Friend Class ClassFlash
                         ValidLen = ValidLen + ValidSumLen
                         ValidSumLen = 0
                         PararaOffset = offset + sizeBlock
-                        FileSumLen = FileSumLen + BlockLen
+                        FileSumLen = FileSumLen + DataLen(BlockCount)
                         BlockCount = BlockCount + 1
                         ReDim Preserve AreaNu(BlockCount)
                         ReDim Preserve FileOffset(BlockCount)
@@ -378,6 +379,7 @@ Partial Friend Class ClassFlash
                         DataLen(BlockCount) = ValidSumLen
                         ExtColNo(BlockCount) = 0
                         ValidLen = ValidLen + ValidSumLen
+                        FileSumLen = FileSumLen + ValidSumLen
                         ValidSumLen = 0
                         BlockCount = BlockCount + 1
                         ReDim Preserve AreaNu(BlockCount)
@@ -403,6 +405,7 @@ Partial Friend Class ClassFlash
                 DataLen(BlockCount) = ValidSumLen
                 ExtColNo(BlockCount) = 0
                 ValidLen = ValidLen + ValidSumLen
+                FileSumLen = FileSumLen + ValidSumLen
                 ValidSumLen = 0
                 BlockCount = BlockCount + 1
                 ReDim Preserve AreaNu(BlockCount)

@@ -216,8 +216,8 @@ Partial Friend Class ClassFlash
             End If
             Return gRes.OK
         Catch ex As Exception
-            Report2.Md = 0
             ReportError("", "EW(fs,as=" & Hex(addrSource) & ",a=" & Hex(addr) & "," & Hex(blockSize) & ",1," & Hex(Report2.Md) & "," & Hex(Report2.Rmd) & "," & Hex(pass) & ",0): " & ex.ToString)
+            Report2.Md = 0
             Return gRes.NO
         End Try
 

@@ -218,9 +218,9 @@ Partial Friend Class ClassFlash
         Set(ByVal value As Boolean)
             ' Cancel goes to Dll and Access as well, so work running in the device layer sees it
             ' too.
-            Dll.Cancel = True
-            Access.Cancel = True
-            mCancel = True
+            Dll.Cancel = value
+            Access.Cancel = value
+            mCancel = value
             mBusy = False
         End Set
     End Property

@@ -277,7 +277,7 @@ Partial Friend Class ClassFlash
             End If
             If (mdover And tmd) > 0 Then
                 ReportError(i, "供电过流", Lang("供电过流(ECO01)!", "Current overload."))
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
             End If
         Next
 
@@ -291,29 +291,29 @@ Partial Friend Class ClassFlash
             ' low nibble too low. For over(1)=&H21, socket #2 has VCC too high and socket #1 has
             ' VCC too low; any hit drops that socket from Md.
             If (over(1) >> 4) And tmd Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VCC电压太高")
             End If
             If (over(1) And tmd) Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VCC电压太低")
             End If
 
             If (over(2) >> 4) And tmd Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VCCQ电压太高")
             End If
             If (over(2) And tmd) Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VCCQ电压太低")
             End If
 
             If (over(3) >> 4) And tmd Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VPP电压太高")
             End If
             If (over(3) And tmd) Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "", "VPP电压太低")
             End If
         Next
@@ -355,7 +355,7 @@ Partial Friend Class ClassFlash
                 Continue For
             End If
             If (mdover And tmd) > 0 Then
-                Report2.Md = Report2.Md And (255 - tmd)
+                Report2.Md = Report2.Md And Not tmd
                 ReportError(i, "供电过流", Lang("供电过流(ECO02)!", "Current overload."))
             End If
         Next

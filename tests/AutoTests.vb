@@ -86,6 +86,25 @@ Public Class AutoTests
     End Sub
 
     <Fact>
+    Public Sub AutoProgramRefusesAPsaSizeAboveTheChipsMaximum()
+        SaveSettings(Sub(ByRef a)
+                         a.SetCfgMode = 1 : a.SetPsa = True : a.SetPsaSize = &H100000
+                     End Sub)
+        Run("AutoProgram")
+        Assert.Equal({0, 0}, Results().Take(2))
+        Assert.Contains("(ESP02)", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub HostClearsTheCancelAndStopFlags()
+        Dim app As New ClassApp
+        app.Cancel = True : app.StopByAuto = True
+        app.Cancel = False : app.StopByAuto = False
+        Assert.False(app.GetCancel)
+        Assert.False(app.GetStopByAuto)
+    End Sub
+
+    <Fact>
     Public Sub MassProgramRunsUntilCancelled()
         Dim app As ClassApp = StartWorker("MassProgram")
         WaitFor(Function() Reports.Where(Function(r) r.Contains("//StopProgram//")).Count() = 1)

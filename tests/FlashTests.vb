@@ -12,12 +12,21 @@ Public Class FlashTests
     <Fact>
     Public Sub ReadFlashCopiesTheChipIntoTheBuffer()
         WriteAt(ChipFile(1, "USER"), &H100000, Data)
+        File.Delete(Path.Combine(Opt.BufferPath, "Buffer0.buf"))
         Run("ReadFlash")
         Assert.Equal(1, Results()(0))
         Assert.Equal(Data, ReadAt(Path.Combine(Opt.BufferPath, "Buffer0.buf"), &H100000, Data.Length))
         Assert.Equal("100000,0,100000,200000,0", File.ReadAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par"))(1))
         Assert.Equal(File.ReadAllBytes(ChipFile(1, "EXT_CSD")), File.ReadAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf")))
         Assert.Contains("校验完成 USER", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub ReadFlashPacksEachRunAfterThePreviousOne()
+        WriteAt(ChipFile(1, "USER"), &H800000, Pattern(&H800000, 3))
+        WriteAt(ChipFile(1, "USER"), &H2000000, Pattern(&H100000, 4))
+        Run("ReadFlash")
+        Assert.Equal({"800000,0,800000,800000,0", "2000000,800000,2000000,100000,0"}, File.ReadAllLines(Path.Combine(Opt.BufferPath, "Buffer0.par")).Skip(1))
     End Sub
 
     <Fact>
@@ -76,6 +85,20 @@ Public Class FlashTests
         Run("VerifyFlash")
         Assert.Equal({1, 1}, Results().Take(2))
         Assert.Contains("Verify Part-Config Success", AllText())
+    End Sub
+
+    <Fact>
+    Public Sub VerifyFlashKeepsThePassingChipWhenLaterOnesHaveAnotherPartitionConfig()
+        AddChip(3) : UseSockets(&H7)
+        WriteUserBuffer(Data, &H100000)
+        Run("CheckId") : Reports.Clear()
+        For n As Integer = 1 To 3
+            WriteAt(ChipFile(n, "USER"), &H100000, Data)
+        Next
+        WriteAt(ChipFile(2, "EXT_CSD"), 140, {1}) : WriteAt(ChipFile(3, "EXT_CSD"), 136, {1})
+        Run("VerifyFlash")
+        Assert.Equal({1, 0, 0}, Results().Take(3))
+        Assert.Contains("EXT_CSD Value: 62=00,136=00,137=00,", AllText())
     End Sub
 
     <Fact>
