@@ -281,6 +281,10 @@ Partial Friend Class ClassFlash
         Dim u As gRes = Dll.SetTimeout(mOpt.PulseNand, mOpt.TimeOutNand, 4000)
         If isCancel(u) Then Return False
         If Not eMmcSelectArea(0, Report2.Md) Then Return False
+        If Not IO.File.Exists(mOpt.BufferPath & "\Buffer1.buf") Then
+            ReportError("编程错误", "编程错误 EXT_CSD Register, 找不到缓冲区EXT_CSD")
+            Report2.Md = 0 : Return False
+        End If
         Dim buf() As Byte = IO.File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
         ' A shorter buffer file is padded with zeros, as VerifyExtCSD does.
         ReDim Preserve buf(511)

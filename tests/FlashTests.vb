@@ -50,11 +50,23 @@ Public Class FlashTests
     <Fact>
     Public Sub ProgramFlashWritesTheBufferIntoBothChips()
         WriteUserBuffer(Data, &H100000)
+        File.WriteAllBytes(Path.Combine(Opt.BufferPath, "Buffer1.buf"), New Byte(99) {})
+        SaveSettings(Sub(ByRef a) a.SelectAreaOnce(1) = True)
         Run("ProgramFlash")
         Assert.Equal({1, 1}, Results().Take(2))
         For n As Integer = 1 To 2
             Assert.Equal(Data, ReadAt(ChipFile(n, "USER"), &H100000, Data.Length))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ProgramFlashStopsWithoutTheExtCsdImage()
+        WriteUserBuffer(Data, &H100000)
+        File.Delete(Path.Combine(Opt.BufferPath, "Buffer1.buf"))
+        SaveSettings(Sub(ByRef a) a.SelectAreaOnce(1) = True)
+        Run("ProgramFlash")
+        Assert.Equal({0, 0}, Results().Take(2))
+        Assert.Contains("找不到缓冲区EXT_CSD", AllText())
     End Sub
 
     <Fact>
