@@ -87,6 +87,9 @@ Partial Public Class FormSetting
             ' throw.
             mAppIni.UserAreaAddrEnd = CLng("&H" + TextBoxSizeUserSector.Text) * &H200
             If mAppIni.UserAreaAddrEnd >= &H200 Then mAppIni.UserAreaAddrEnd -= 1
+            ' Adding 1 turns the inclusive end address back into a byte count, e.g. 0x1FFFFF + 1 =
+            ' 0x200000.
+            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEnd + 1
 
         Else
             ' In this branch only the Once fields below are written. AutoErase, Program, EraseLast
@@ -129,6 +132,7 @@ Partial Public Class FormSetting
             mAppIni.UserAreaAddrStartOnce = &H0
             mAppIni.UserAreaAddrEndOnce = CLng("&H" + TextBoxSizeUserSector.Text) * &H200
             If mAppIni.UserAreaAddrEndOnce >= &H200 Then mAppIni.UserAreaAddrEndOnce -= 1
+            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEndOnce + 1
         End If
 
         mAppIni.StopBySize = CheckBoxStopBySize.Checked
@@ -310,14 +314,6 @@ Partial Public Class FormSetting
 
         ' Append is False, so the whole file is replaced with the 512-byte image.
         My.Computer.FileSystem.WriteAllBytes(FileDataBuf1, mByte, False)
-
-        ' Adding 1 turns the inclusive end address back into a byte count, e.g. 0x1FFFFF + 1 =
-        ' 0x200000. It reads the end address of the branch that ran above.
-        If InStr(mShowType, "MassProgram") > 0 Or InStr(mShowType, "AutoProgram") > 0 Or InStr(mShowType, "Setting") > 0 Then
-            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEnd + 1
-        Else
-            mOpt.SelectAreaSize(0) = mAppIni.UserAreaAddrEndOnce + 1
-        End If
 
         mAppIni.ProgramDataZero = False
         ' ProgramDataZero is always saved as False; only its size index comes from the form.
