@@ -415,7 +415,7 @@ SkipLoop:
         If res Then
             ' 512 bytes, the size of the eMMC extended CSD register.
             ReDim mSetEcsdVal(511)
-            res = SetPartCofig_GetValue(mSetEcsdVal)
+            res = SetPartConfig_GetValue(mSetEcsdVal)
         End If
         Return res
     End Function
@@ -563,11 +563,11 @@ SkipLoop:
             Return res
         End If
         Dim t0 As Integer = My.Computer.Clock.TickCount
-        Dim setPartCofigOk As Boolean = False
-        ' Only when setPartCofigOk comes back True is the device power-cycled, detected again and
+        Dim setPartConfigOk As Boolean = False
+        ' Only when setPartConfigOk comes back True is the device power-cycled, detected again and
         ' its settings verified, all before any blank, erase or write.
-        If res And mAppIni.Program Then res = SetPartCofig_Write(mSetEcsdVal, setPartCofigOk)
-        If res And setPartCofigOk Then '猜想：ext_csd[160](ERASU)需要等待一定时间不然其它分区会变差，ext_csd[161](SECU)与能否读ID无任何关系
+        If res And mAppIni.Program Then res = SetPartConfig_Write(mSetEcsdVal, setPartConfigOk)
+        If res And setPartConfigOk Then '猜想：ext_csd[160](ERASU)需要等待一定时间不然其它分区会变差，ext_csd[161](SECU)与能否读ID无任何关系
             ReportAlarm("设置分区属性后检查器件复位上电 …(" & (mReadIdTimeout \ 100).ToString & ")", False)
             Dll.PowerOff()
             Report2.Oper = "CheckAd"
@@ -614,7 +614,7 @@ SkipLoop:
 
             If res And Report2.Md > 0 Then resCode = Dll.PowerOn0Ms(Report2.Md, False, nCurrSav, nVoltSav)
             If res Then
-                res = SetPartCofig_Verify(mSetEcsdVal)
+                res = SetPartConfig_Verify(mSetEcsdVal)
                 If res Then
                     ReportSuccess(Lang("设置完成", "Set success"), Lang("完成设置分区属性", "Completed setting partition."), My.Computer.Clock.TickCount - t0)
                 End If
@@ -769,7 +769,7 @@ SkipLoop:
             End If
             ' The final partition-setting check runs whenever Program or Verify is on, even when
             ' no setting was written.
-            If res And (mAppIni.Program Or mAppIni.Verify) Then res = SetPartCofig_VerifyLast(mSetEcsdVal)
+            If res And (mAppIni.Program Or mAppIni.Verify) Then res = SetPartConfig_VerifyLast(mSetEcsdVal)
             ' For handler starts, the sockets taken out at entry are merged back and the result is
             ' forced True.
             If Report2.RunByStart > 0 Then '测试时，自动去掉不在位置的芯片

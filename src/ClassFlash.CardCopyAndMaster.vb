@@ -51,8 +51,8 @@ Partial Class ClassFlash
             Dim Page As Integer = CInt(mDev.SizeNandPage(0))
 
             ' This &HFF pattern is used for partitions whose checksum marks them as all &HFF.
-            Dim pattem(Block - 1) As Byte
-            For i As Integer = 0 To Block - 1 : pattem(i) = &HFF : Next
+            Dim pattern(Block - 1) As Byte
+            For i As Integer = 0 To Block - 1 : pattern(i) = &HFF : Next
 
             Dim CardAddr As Long = 0
             Dim mdOld As Integer = Report2.Md
@@ -68,7 +68,7 @@ Partial Class ClassFlash
                 ' written from the &HFF pattern instead of the image. For example, 4096 bytes with
                 ' checksum 1,044,480 takes this path. Buffered mode always reads the buffer file.
                 If mOpt.NoneBuffer And Part.ParSize(AreaNo, i) * &HFF = Part.ParCheckSum(AreaNo, i) Then
-                    res = eMmcWrite(pattem, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, DataSize, ChkSum)
+                    res = eMmcWrite(pattern, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, DataSize, ChkSum)
                 Else
                     res = eMmcWrite(fs, ParAddr, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, DataSize, ChkSum)
                 End If
@@ -148,8 +148,8 @@ Partial Class ClassFlash
             Dim Block As Integer = mBlockSizeNormal
             Dim Page As Integer = CInt(mDev.SizeNandPage(0))
 
-            Dim pattem(Block - 1) As Byte
-            For i As Integer = 0 To Block - 1 : pattem(i) = &HFF : Next
+            Dim pattern(Block - 1) As Byte
+            For i As Integer = 0 To Block - 1 : pattern(i) = &HFF : Next
 
             Dim CrcOk As Boolean = True
             If mOpt.ChecksumValue(0).Length < 8 Then
@@ -171,7 +171,7 @@ Partial Class ClassFlash
                     ' This is the same &HFF shortcut as in WriteCard. It applies only in no-buffer
                     ' mode, and only when the checksum equals the size times &HFF.
                     If mOpt.NoneBuffer And Part.ParSize(AreaNo, i) * &HFF = Part.ParCheckSum(AreaNo, i) Then
-                        res = eMmcVerify(pattem, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, VerifySize, ChkSum)
+                        res = eMmcVerify(pattern, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, VerifySize, ChkSum)
                     Else
                         res = eMmcVerify(fs, ParAddr, CardAddrBegin, CardAddrEnd, Block, Page, AreaNo, CardAddr, VerifySize, ChkSum, True)
                     End If
@@ -297,7 +297,7 @@ Partial Class ClassFlash
 
             ' A new Byte array is all zeros, which is the 00H pattern that is written and
             ' compared.
-            Dim Pattem(BlockSize - 1) As Byte
+            Dim pattern(BlockSize - 1) As Byte
             If mAppIni.StopBySpeed And area = 0 Then
                 ' OpTime = 16 / StopBySpeedValue × 1000, so a value of 8 gives 2000. A value of 0
                 ' makes CInt overflow, which ends in the EWD00 handler.
@@ -308,10 +308,10 @@ Partial Class ClassFlash
             End If
             res = ModuleDLL.gRes.Ok
 
-            ' ComplateSize grows by BlockSize per step and counts bytes handled, not the address
+            ' completeSize grows by BlockSize per step and counts bytes handled, not the address
             ' reached. In the stride modes it stays far below UserSize, and the loop ends on add
             ' instead.
-            Dim ComplateSize As Long = 0
+            Dim completeSize As Long = 0
             Dim VerifySize As Long = 0
 
             '循环编程
@@ -325,7 +325,7 @@ Partial Class ClassFlash
                 If CardAddrEnd + 1 > UserSize Then CardAddrEnd = UserSize - 1
 
                 '编程写入
-                res = eMmcWrite(Pattem, CardAddrBegin, CardAddrEnd, BlockSize, Page, area, ComplateSize, UserSize, vsize)
+                res = eMmcWrite(pattern, CardAddrBegin, CardAddrEnd, BlockSize, Page, area, completeSize, UserSize, vsize)
                 If isCancel(res, "ECM050") Or res <> ModuleDLL.gRes.Ok Then Exit For
 
                 '检查
@@ -340,25 +340,25 @@ Partial Class ClassFlash
                         ckEd = CardAddrEnd
                         vsize = 0
                     End If
-                    res = eMmcVerify(Pattem, CardAddrBegin, ckEd, BlockSize, Page, area, ComplateSize, UserSize, vsize)
+                    res = eMmcVerify(pattern, CardAddrBegin, ckEd, BlockSize, Page, area, completeSize, UserSize, vsize)
                     If isCancel(res, "ECM051") Or res <> ModuleDLL.gRes.Ok Then Exit For
                     ' Verify time is summed separately so it can be taken out of the programming
                     ' rate below.
                     verifyTime += (My.Computer.Clock.TickCount - verifyTimes)
                 End If
 
-                ComplateSize += BlockSize
+                completeSize += BlockSize
                 If VerifyNow Then
                     If area = 0 And FirstCheck Then
                         ' VerifySize adds only the bytes actually compared, so the verify rate
                         ' reflects the shortened checks.
                         VerifySize += (ckEd - CardAddrBegin + 1)
                     Else
-                        VerifySize = ComplateSize
+                        VerifySize = completeSize
                     End If
                 End If
-                If ComplateSize > UserSize Then
-                    ComplateSize = UserSize
+                If completeSize > UserSize Then
+                    completeSize = UserSize
                     Exit For
                 End If
             Next
@@ -370,16 +370,16 @@ Partial Class ClassFlash
             End If
 
             If area = 0 Then
-                ComplateSize = CInt(ComplateSize \ &H100000)
-                Dim tz As String = "编程完成" & mAreaName(area) & ", 全空数据(00H)共:" & ComplateSize.ToString & "MB"
+                completeSize = CInt(completeSize \ &H100000)
+                Dim tz As String = "编程完成" & mAreaName(area) & ", 全空数据(00H)共:" & completeSize.ToString & "MB"
                 If VerifyNow Then
                     VerifySize = CInt(VerifySize \ &H100000)
                     ' For example, 4096 MB over 60 s in total with 12 s spent verifying gives 4096
                     ' / 48 = 85.33 MB/s programming speed.
-                    tz &= ", 编程速率:" & Format(ComplateSize / ((My.Computer.Clock.TickCount - Report2.Times - verifyTime) / 1000), "#0.00") & "MB/s"
+                    tz &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times - verifyTime) / 1000), "#0.00") & "MB/s"
                     tz &= ", 校验速率:" & Format(VerifySize / (verifyTime / 1000), "#0.00") & "MB/s"
                 Else
-                    tz &= ", 编程速率:" & Format(ComplateSize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
+                    tz &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
                 End If
                 ReportSuccess("编程完成", tz)
             Else
@@ -464,10 +464,10 @@ Partial Class ClassFlash
                 Return False
             End If
 
-            Dim Pattem(BlockSize - 1) As Byte
+            Dim pattern(BlockSize - 1) As Byte
 
             res = ModuleDLL.gRes.Ok
-            Dim ComplateSize As Long = 0
+            Dim completeSize As Long = 0
             Dim VerifySize As Long = 0
             For add As Long = 0 To UserSize - 1 Step BlockSizeZero
                 Dim CardAddrBegin As Long = add
@@ -476,28 +476,28 @@ Partial Class ClassFlash
                 If CardAddrEnd + 1 > UserSize Then CardAddrEnd = UserSize - 1
                 Dim VerifySizeTemp As Long
                 ' Fast verify in the user area compares only the first 1 MiB of each step.
-                ' BlockSize and Pattem shrink to 1 MiB here and keep that size for the remaining
-                ' steps, so ComplateSize then grows by 1 MiB per step.
+                ' BlockSize and pattern shrink to 1 MiB here and keep that size for the remaining
+                ' steps, so completeSize then grows by 1 MiB per step.
                 If area = 0 And FastVerify = True And CardAddrEnd + 1 - CardAddrBegin > &H100000 Then
                     CardAddrEnd = CardAddrBegin + &H100000 - 1
                     BlockSize = &H100000
                     ' ReDim without Preserve gives a fresh zero-filled buffer, which keeps the 00H
                     ' pattern.
-                    ReDim Pattem(BlockSize - 1)
+                    ReDim pattern(BlockSize - 1)
                     VerifySizeTemp = 0
                 End If
 
-                res = eMmcVerify(Pattem, CardAddrBegin, CardAddrEnd, BlockSize, Page, area, ComplateSize, UserSize, VerifySizeTemp)
+                res = eMmcVerify(pattern, CardAddrBegin, CardAddrEnd, BlockSize, Page, area, completeSize, UserSize, VerifySizeTemp)
                 If isCancel(res, "ECM052") Or res <> ModuleDLL.gRes.Ok Then Exit For
 
-                ComplateSize += BlockSize
+                completeSize += BlockSize
                 If area = 0 And FastVerify = True Then
                     VerifySize += (CardAddrEnd - CardAddrBegin + 1)
                 Else
-                    VerifySize = ComplateSize
+                    VerifySize = completeSize
                 End If
-                If ComplateSize > UserSize Then
-                    ComplateSize = UserSize
+                If completeSize > UserSize Then
+                    completeSize = UserSize
                     Exit For
                 End If
             Next

@@ -836,7 +836,7 @@ Partial Friend Class ClassFlash
             ' target is the EXT_CSD image in Buffer1.buf.
             mSetEcsdVal = File.ReadAllBytes(mOpt.BufferPath & "\Buffer1.buf")
             ReDim Preserve mSetEcsdVal(511)
-            bRes = SetPartCofig_VerifyLast(mSetEcsdVal)
+            bRes = SetPartConfig_VerifyLast(mSetEcsdVal)
         End If
 
         StopProgram(bRes)

@@ -15,7 +15,7 @@ Partial Friend Class ClassFlash
     ''' written, because under the eMMC standard a new partition layout takes effect only after a
     ''' power cycle.
     ''' </summary>
-    Private Function SetPartCofig_Write(ByVal ecsd As Byte(), ByRef rePoweron As Boolean) As Boolean
+    Private Function SetPartConfig_Write(ByVal ecsd As Byte(), ByRef rePoweron As Boolean) As Boolean
         ReportOnceStart(Lang("正在设置", "Setting"), Lang("正在设置分区属性", "Setting eMMC Configuration") & CalcAdNo(Report2.Md) & " …")
         Dim BackExtCsd As Byte() = New Byte(511) {}
         Dim errStr As String = ""
@@ -165,10 +165,10 @@ Partial Friend Class ClassFlash
 
     ''' <summary>
     ''' Reads each remaining socket back and compares 136..156 and 167 with the targets, and 162 and
-    ''' 163 when SetExtCsd flags them (as SetPartCofig_Write writes them). The first mismatch drops
+    ''' 163 when SetExtCsd flags them (as SetPartConfig_Write writes them). The first mismatch drops
     ''' the socket.
     ''' </summary>
-    Private Function SetPartCofig_Verify(ByVal ecsd As Byte()) As Boolean
+    Private Function SetPartConfig_Verify(ByVal ecsd As Byte()) As Boolean
         ReportOnceStart(Lang("正在校验", "Verify"), Lang("正在校验分区属性", "Verify eMMC Configuration") & CalcAdNo(Report2.Md) & " …")
         Dim BackExtCsd As Byte()
         Dim tempReport As gRes
@@ -222,7 +222,7 @@ Partial Friend Class ClassFlash
     ''' 155, 156, 167 and the optional group are compared only when SetExtCsd flags them, and other
     ''' bytes are never compared.
     ''' </summary>
-    Private Function SetPartCofig_VerifyLast(ByVal ecsd As Byte()) As Boolean
+    Private Function SetPartConfig_VerifyLast(ByVal ecsd As Byte()) As Boolean
         ReportOnceStart(Lang("正在校验", "Verify"), Lang("正在校验分区属性", "Verify eMMC Configuration") & CalcAdNo(Report2.Md) & " …")
         Dim BackExtCsd As Byte()
         Dim errStr As String = ""
@@ -330,7 +330,7 @@ verify_next:
     ''' buffer folder. The file must exist and hold exactly 512 bytes, one EXT_CSD image. A missing
     ''' file, a wrong size or any mismatch clears Report2.Md, so no socket goes on.
     ''' </summary>
-    Private Function SetPartCofig_GetValue(ByRef ecsd As Byte()) As Boolean
+    Private Function SetPartConfig_GetValue(ByRef ecsd As Byte()) As Boolean
         ReportStart(Lang("正在操作", "Opering"), Lang("检测分区属性设置值 [", "Get eMMC configuration value of [") & gSetCfgName(mAppIni.SetCfgMode) & "] …")
         Dim byt As Integer
         Dim cfgStr As String

@@ -402,7 +402,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub TextBoxSetPsaMaxSize2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSetPsaMaxSize22Len4.KeyPress
+    Private Sub TextBoxSetPsaMaxSize22Len4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSetPsaMaxSize22Len4.KeyPress
         ' Every typed key is passed through GetKeyCharHex and then upper-cased before it reaches
         ' the box.
         e.KeyChar = UCase(GetKeyCharHex(e.KeyChar))
@@ -463,7 +463,7 @@ Partial Public Class FormSetting
     ''' For eMMC_GPP_FAC, the warning appears on every click, including a click that checks the box.
     ''' The box is always re-checked. The answer from Msg is not used.
     ''' </summary>
-    Private Sub CheckBoxSetGppSizeSlcWrRel_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd143154GppSize.CheckedChanged
+    Private Sub chkSetEcsd143154GppSize_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd143154GppSize.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         If InStr(mAppName, "eMMC_GPP_FAC") > 0 Then
@@ -544,7 +544,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxSetGpp1Size_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd143Gpp1.CheckedChanged
+    Private Sub chkSetEcsd143Gpp1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd143Gpp1.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String
@@ -566,7 +566,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxSetGpp2Size_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd146Gpp2.CheckedChanged
+    Private Sub chkSetEcsd146Gpp2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd146Gpp2.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = "Set【" & chkSetEcsd146Gpp2.Text & "】，将影响到 User Data Area 与 General Purpose Partitions 的属性操作！" & _
@@ -581,7 +581,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxSetGpp3Size_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd149Gpp3.CheckedChanged
+    Private Sub chkSetEcsd149Gpp3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd149Gpp3.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = "Set【" & chkSetEcsd149Gpp3.Text & "】，将影响到 User Data Area 与 General Purpose Partitions 的属性操作！" & _
@@ -594,7 +594,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxSetGpp4Size_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd152Gpp4.CheckedChanged
+    Private Sub chkSetEcsd152Gpp4_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSetEcsd152Gpp4.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = "Set【" & chkSetEcsd152Gpp4.Text & "】，将影响到 User Data Area 与 General Purpose Partitions 的属性操作！" & _
@@ -645,7 +645,7 @@ Partial Public Class FormSetting
     ''' for the option losing its selection. In that case Checked is False and the combos are
     ''' enabled.
     ''' </summary>
-    Private Sub rbtSetEcsd140BySetSize_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140BySizeMb.CheckedChanged
+    Private Sub rbtSetEcsd140BySizeMb_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140BySizeMb.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = ""
@@ -659,7 +659,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub rbtSetEcsd140ByMaxSize_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140ByMax157.CheckedChanged
+    Private Sub rbtSetEcsd140ByMax157_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140ByMax157.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = ""
@@ -677,7 +677,7 @@ Partial Public Class FormSetting
     ''' The raw register combos are editable only while set-value mode is selected. This handler
     ''' does not consult chkSetEcsd140.
     ''' </summary>
-    Private Sub rbtSetEcsd140ByValue_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140BySetVal.CheckedChanged
+    Private Sub rbtSetEcsd140BySetVal_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbtSetEcsd140BySetVal.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         Dim m As String = ""

@@ -82,7 +82,7 @@ Partial Public Class FormSetting
         e.KeyChar = Chr(0)
     End Sub
 
-    Private Sub CheckBoxSetExtCsd156Value_CheckedChanged(sender As Object, e As EventArgs) Handles chkSetEcsd156ENH2.CheckedChanged, chkSetEcsd156ENH3.CheckedChanged, chkSetEcsd156ENH4.CheckedChanged, chkSetEcsd156ENH1.CheckedChanged, chkSetEcsd156ENH0.CheckedChanged
+    Private Sub chkSetEcsd156ENH_CheckedChanged(sender As Object, e As EventArgs) Handles chkSetEcsd156ENH2.CheckedChanged, chkSetEcsd156ENH3.CheckedChanged, chkSetEcsd156ENH4.CheckedChanged, chkSetEcsd156ENH1.CheckedChanged, chkSetEcsd156ENH0.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         SetExtCsd156()
@@ -303,7 +303,7 @@ Partial Public Class FormSetting
 
     End Sub
 
-    Private Sub PanelSelectConfigSetDevice_Paint(sender As Object, e As PaintEventArgs) Handles PanelSetCfgMode.Paint
+    Private Sub PanelSetCfgMode_Paint(sender As Object, e As PaintEventArgs) Handles PanelSetCfgMode.Paint
 
     End Sub
 

@@ -205,7 +205,7 @@ Partial Public Class FormSetting
         e.KeyChar = Nothing
     End Sub
 
-    Private Sub CheckBoxCopyCardNotVerify_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxNotDownload.CheckedChanged
+    Private Sub CheckBoxNotDownload_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxNotDownload.CheckedChanged
         ' mBusy skips this handler while other code sets controls. Declining below unchecks the
         ' box and re-enters, but with Checked False no prompt repeats.
         If mBusy Then Exit Sub
@@ -226,7 +226,7 @@ Partial Public Class FormSetting
     ''' <summary>
     ''' Erase settings stay enabled only while erase is on.
     ''' </summary>
-    Private Sub CheckBoxAutoErase_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxErase.CheckedChanged
+    Private Sub CheckBoxErase_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxErase.CheckedChanged
         If mBusy Then Exit Sub
 
         If CheckBoxErase.Checked Then
@@ -242,7 +242,7 @@ Partial Public Class FormSetting
         End If
     End Sub
 
-    Private Sub CheckBoxAutoEraseAfterPv_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxEraseLast.CheckedChanged
+    Private Sub CheckBoxEraseLast_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxEraseLast.CheckedChanged
         If mBusy Then Exit Sub
 
         ' Unlike the first erase box, the blank-after-erase box here is only disabled, never
@@ -293,7 +293,7 @@ Partial Public Class FormSetting
     ''' App names containing SetPSA force the box on. Otherwise answering yes re-checks it, and
     ''' answering no leaves it unchecked.
     ''' </summary>
-    Private Sub CheckBoxAutoProgram_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxProgram.CheckedChanged
+    Private Sub CheckBoxProgram_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxProgram.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
 
@@ -315,7 +315,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxAutoVerify_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxVerify.CheckedChanged
+    Private Sub CheckBoxVerify_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxVerify.CheckedChanged
         If mBusy Then Exit Sub
         mBusy = True
         ' The fast/full choice is enabled only while verify is on.
@@ -323,7 +323,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxAutoBlank_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxBlank.CheckedChanged
+    Private Sub CheckBoxBlank_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxBlank.CheckedChanged
         If mBusy Then Exit Sub
         ' The blank options are enabled only while blank check is on.
         If CheckBoxBlank.Checked = True Then
@@ -340,7 +340,7 @@ Partial Public Class FormSetting
     ''' <summary>
     ''' GetKeyCharNumeral filters what can be typed into the speed value.
     ''' </summary>
-    Private Sub ComboBoxStopBySpeedMs_KeyPress(sender As Object, e As KeyPressEventArgs) Handles ComboBoxStopBySpeedValue.KeyPress
+    Private Sub ComboBoxStopBySpeedValue_KeyPress(sender As Object, e As KeyPressEventArgs) Handles ComboBoxStopBySpeedValue.KeyPress
         e.KeyChar = GetKeyCharNumeral(e.KeyChar)
     End Sub
 
@@ -361,7 +361,7 @@ Partial Public Class FormSetting
     ''' TLC and MLC are mutually exclusive. mBusy makes the handler of the other box exit when it is
     ''' cleared below. Every exit path resets mBusy.
     ''' </summary>
-    Private Sub CheckBoxAutoTlcTest_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxTLC.CheckedChanged
+    Private Sub CheckBoxTLC_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxTLC.CheckedChanged
         If mBusy Then Exit Sub
 
         If CheckBoxTLC.Checked Then
@@ -401,7 +401,7 @@ Partial Public Class FormSetting
     ''' This box always ends up checked. An uncheck reverts at once; setting True again raises no
     ''' further event because the value no longer changes.
     ''' </summary>
-    Private Sub CheckBoxWriteWithCRC_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxProgramCRC.CheckedChanged
+    Private Sub CheckBoxProgramCRC_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxProgramCRC.CheckedChanged
         CheckBoxProgramCRC.Checked = True
     End Sub
 
@@ -452,7 +452,7 @@ Partial Public Class FormSetting
         CheckBoxCheckIdOneByOne.Enabled = CheckBoxCheckId.Checked
     End Sub
 
-    Private Sub cmbStopEcsd248Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd268.SelectedIndexChanged
+    Private Sub cmbStopEcsd268_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd268.SelectedIndexChanged
 
     End Sub
 
@@ -497,11 +497,11 @@ Partial Public Class FormSetting
         End If
     End Sub
 
-    Private Sub cmbStopEcsd157Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd157Len3.SelectedIndexChanged
+    Private Sub cmbStopEcsd157Len3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd157Len3.SelectedIndexChanged
 
     End Sub
 
-    Private Sub cmbStopEcsd157Value_Leave(sender As Object, e As EventArgs) Handles cmbStopEcsd157Len3.Leave
+    Private Sub cmbStopEcsd157Len3_Leave(sender As Object, e As EventArgs) Handles cmbStopEcsd157Len3.Leave
         If Me.mBusy Then Exit Sub
 
         Dim cmb As ComboBox = DirectCast(sender, ComboBox)

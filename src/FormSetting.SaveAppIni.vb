@@ -442,7 +442,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CheckBoxSet155_CheckedChanged(sender As Object, e As EventArgs) Handles chkSetEcsd155.CheckedChanged
+    Private Sub chkSetEcsd155_CheckedChanged(sender As Object, e As EventArgs) Handles chkSetEcsd155.CheckedChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -478,14 +478,14 @@ Partial Public Class FormSetting
     End Sub
 
 
-    Private Sub cmbStopEcsd157Value_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbStopEcsd157Len3.KeyPress
+    Private Sub cmbStopEcsd157Len3_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbStopEcsd157Len3.KeyPress
         ' Typed characters pass through GetKeyCharHex and are upper-cased. StringToBytes later
         ' parses this text.
         e.KeyChar = UCase(GetKeyCharHex(e.KeyChar))
     End Sub
 
 
-    Private Sub ComboBoxSetExtCsd179Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd179.SelectedIndexChanged
+    Private Sub cmbSetEcsd179_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd179.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -506,7 +506,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub ComboBoxSetExtCsd177Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd177.SelectedIndexChanged
+    Private Sub cmbSetEcsd177_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd177.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -515,7 +515,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub ComboBoxSetExtCsd178Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd178.SelectedIndexChanged
+    Private Sub cmbSetEcsd178_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd178.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -524,7 +524,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub ComboBoxSetExtCsd173Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd173.SelectedIndexChanged
+    Private Sub cmbSetEcsd173_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd173.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -538,12 +538,12 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub ComboBoxSetExtCsd171Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd171.SelectedIndexChanged
+    Private Sub cmbSetEcsd171_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd171.SelectedIndexChanged
         If mBusy = True Then
             Exit Sub
         End If
     End Sub
-    Private Sub ComboBoxSetExtCsd169Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd169.SelectedIndexChanged
+    Private Sub cmbSetEcsd169_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd169.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -556,7 +556,7 @@ Partial Public Class FormSetting
 
         mBusy = False
     End Sub
-    Private Sub ComboBoxSetExtCsd163Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd163.SelectedIndexChanged
+    Private Sub cmbSetEcsd163_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd163.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -585,7 +585,7 @@ Partial Public Class FormSetting
 
         mBusy = False
     End Sub
-    Private Sub ComboBoxSetExtCsd162Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd162.SelectedIndexChanged
+    Private Sub cmbSetEcsd162_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd162.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -597,7 +597,7 @@ Partial Public Class FormSetting
 
         mBusy = False
     End Sub
-    Private Sub ComboBoxSetExtCsd62Value_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd62.SelectedIndexChanged
+    Private Sub cmbSetEcsd62_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSetEcsd62.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
 
@@ -610,7 +610,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub CcmbStopEcsd155_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd155Value.SelectedIndexChanged, cmbStopEcsd192.SelectedIndexChanged
+    Private Sub cmbStopEcsd155_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStopEcsd155Value.SelectedIndexChanged, cmbStopEcsd192.SelectedIndexChanged
         If mBusy = True Then Exit Sub
         mBusy = True
         ' Setting 155 while filtering for a 155 value other than 01 only beeps and warns; no

@@ -73,16 +73,16 @@ Partial Public Class FormSetting
 #End Region
 
 #Region ""
-    Private Sub TextBoxAddrHex_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSizeUserSector.KeyPress
+    Private Sub TextBoxSizeUserSector_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSizeUserSector.KeyPress
         ' Upper case keeps the sector text in the same form as the Hex() output written by the MB
         ' handler.
         e.KeyChar = UCase(GetKeyCharHex(e.KeyChar))
     End Sub
-    Private Sub TextBoxAddrDec_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSizeUserMB.KeyPress
+    Private Sub TextBoxSizeUserMB_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxSizeUserMB.KeyPress
         e.KeyChar = GetKeyCharNumeral(e.KeyChar)
     End Sub
 
-    Private Sub TextBoxAutoEndSector_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxSizeUserSector.TextChanged
+    Private Sub TextBoxSizeUserSector_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxSizeUserSector.TextChanged
         ' Only the box the user is typing in converts. Writing the other box fires its
         ' TextChanged, but that box is not focused and exits, so the two handlers never feed each
         ' other.
@@ -104,7 +104,7 @@ Partial Public Class FormSetting
         ' Typing a size switches the area mode to the custom size.
         RadioButtonSizeUser.Checked = True
     End Sub
-    Private Sub TextBoxAutoEndSizeMB_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxSizeUserMB.TextChanged
+    Private Sub TextBoxSizeUserMB_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxSizeUserMB.TextChanged
         If TextBoxSizeUserMB.Focused = False Then Exit Sub
         If TextBoxSizeUserMB.Text.Trim() = "" Then Exit Sub
         ' A size of 0 MB gives sector "0" directly.
@@ -142,7 +142,7 @@ Partial Public Class FormSetting
         mBusy = False
     End Sub
 
-    Private Sub ComboBoxAutoBlankAfterPvSize_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBoxBlankSize.KeyPress, ComboBoxEraseBlankSize.KeyPress, ComboBoxEraseLastBlankSize.KeyPress, ComboBoxEraseTimes.KeyPress, ComboBoxEraseLastTimes.KeyPress
+    Private Sub ComboBoxBlankSize_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBoxBlankSize.KeyPress, ComboBoxEraseBlankSize.KeyPress, ComboBoxEraseLastBlankSize.KeyPress, ComboBoxEraseTimes.KeyPress, ComboBoxEraseLastTimes.KeyPress
         ' Replaces every typed key with a null char, so these combos change only by picking from
         ' the list.
         e.KeyChar = Nothing
@@ -175,7 +175,7 @@ Partial Public Class FormSetting
             CheckBoxMLC.Enabled = True
         End If
     End Sub
-    Private Sub RadioButtonScanMaster_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonCopyMaster.CheckedChanged
+    Private Sub RadioButtonCopyMaster_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonCopyMaster.CheckedChanged
         If RadioButtonNormal.Checked Then
             PanelProgramSpeed.Enabled = True
             CheckBoxNotDownload.Enabled = False

@@ -126,19 +126,19 @@ Module ModuleOption
 
     ''' <summary>
     ''' Always returns True, either from a parsed blockFormat or from the size-based defaults.
-    ''' Integer targets round the "/" results to nearest, so 1024 blocks give a default badBlcokMax
+    ''' Integer targets round the "/" results to nearest, so 1024 blocks give a default badBlockMax
     ''' of 20 (20.48).
     ''' </summary>
-    Friend Function GetInitSwbit(ByVal sizeNand As Long, ByVal sizePage As Long, ByVal blockSum As Long, ByVal blockFormat As String, ByRef swBit As Integer, ByRef swByte As Integer, ByRef badBlcokMax As Integer) As Boolean
+    Friend Function GetInitSwbit(ByVal sizeNand As Long, ByVal sizePage As Long, ByVal blockSum As Long, ByVal blockFormat As String, ByRef swBit As Integer, ByRef swByte As Integer, ByRef badBlockMax As Integer) As Boolean
 
         GetInitSwbit = False
-        badBlcokMax = blockSum / 50
+        badBlockMax = blockSum / 50
 
         If blockFormat <> "X" Then
             Dim blockList() As String
             Dim pageList() As String
             ' The format is "bits/bytes" or "bits/bytes+maxbad", so "8/512+40" gives swBit 8,
-            ' swByte 512 and badBlcokMax 40. Without a "/", the defaults below apply. A
+            ' swByte 512 and badBlockMax 40. Without a "/", the defaults below apply. A
             ' non-numeric field makes CInt throw.
             blockList = Split(blockFormat, "/")
             If blockList.Length >= 2 Then
@@ -146,7 +146,7 @@ Module ModuleOption
                 pageList = Split(blockList(1), "+")
                 swByte = CInt(pageList(0))
                 If pageList.Length >= 2 Then
-                    badBlcokMax = CInt(pageList(1))
+                    badBlockMax = CInt(pageList(1))
                 End If
                 GetInitSwbit = True
             End If
