@@ -38,7 +38,7 @@ Partial Friend Class ClassFlash
         If ok_res <> 1 Then
             ReportError("检查错误", "检查母片错误(ECM901)")
             Report2.Md = 0
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
 
@@ -58,7 +58,7 @@ Partial Friend Class ClassFlash
         If Not ok Or I = 0 Then
             ReportError("检查错误", "检查母片错误(ECM902)！请确保放入有效母片...")
             Report2.Md = 0
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
 
@@ -66,7 +66,7 @@ Partial Friend Class ClassFlash
         If (AdNo And 256) > 0 Then
             Report2.Md = 0
             ReportError("检查错误", "检查母片错误(ECM903), 母片座检测到过流")
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
 

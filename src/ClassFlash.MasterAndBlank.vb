@@ -38,7 +38,7 @@ Partial Friend Class ClassFlash
         If res <> gRes.OK Then
             ReportError("检查错误", "检查母片错误(EFM901)")
             Report2.Md = 0
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
 
@@ -57,7 +57,7 @@ Partial Friend Class ClassFlash
         If (Not ok) Or cardMd = 0 Then
             ReportError("检查错误", "检查母片错误(EFM902)！请确保放入有效母片...")
             Report2.Md = 0
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
         cardMd = chipMd
@@ -67,7 +67,7 @@ Partial Friend Class ClassFlash
         If (cardMd And &H100) > 0 Then
             Report2.Md = 0
             ReportError("检查错误", "检查母片错误(EFM903), 母片座检测到过流")
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
 
@@ -78,7 +78,7 @@ Partial Friend Class ClassFlash
         If Not eMmcSelectArea(nowarea, 256) Then
             ReportError("检查错误", "检查母片错误(EFM094)")
             Report2.Md = 0
-            Report2.Res(8) = 0
+            Report2.Res(8) = gRes.Fail
             Return False
         End If
         If mAppIni.ProgramSpeed > 0 Then mCanHighSpeed = True Else mCanHighSpeed = False
@@ -91,29 +91,29 @@ Partial Friend Class ClassFlash
                 Return True
             Else
                 ReportError("找不到分区表", "找不到母片分区表, 不能进行母片拷贝烧录, 请先分析母片")
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
         Else
             Dim msg As String = ""
             If Not GetMasterInfo(msg) Then
                 ReportError("检查错误", msg)
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
             If mParMasterMid <> mIdm(8) Or mParMasterPnm <> mIdv(8) Then
                 ReportError("母片不匹配", "检测到母片MID/PNM与母片分区表不匹配！")
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
             If mParMasterSize(0) <> mAreaSize(8, 0) Then
                 ReportError("母片不匹配", "检测到母片USER Area Size与母片分区表不匹配！")
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
             If mParMasterSize(2) <> mAreaSize(8, 2) Then
                 ReportError("母片不匹配", "检测到母片BOOT Partition Size与母片分区表不匹配！")
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
             Dim find As Boolean = False
@@ -124,7 +124,7 @@ Partial Friend Class ClassFlash
             Next
             If Not find Then
                 ReportError("母片不匹配", "检测到母片CID与母片分区表不匹配！")
-                Report2.Res(8) = 0
+                Report2.Res(8) = gRes.Fail
                 Return False
             End If
             Dll.PowerOff()
@@ -228,7 +228,7 @@ Partial Friend Class ClassFlash
                         If form.No Then
                             If Not ModuleOption.OpenMasterPar(mOpt.BufferPath, pathName2 & filename(0)) Then
                                 ReportError("", "更新分区表错误")
-                                Report2.Res(8) = 0
+                                Report2.Res(8) = gRes.Fail
                                 '
                                 Return False
                             End If

@@ -508,7 +508,7 @@ Partial Friend Class ClassFlash
 
     ''' <summary>
     ''' Writes one EXT_CSD byte and reads the whole register back until byte a equals v. A result of
-    ''' 1 is treated as success.
+    ''' OK is treated as success.
     ''' </summary>
     Private Function WriteEcsdByVerify(ByVal d As Integer, ByVal a As Integer, ByVal v As Integer, ByRef dat() As Byte, Optional ByRef rev As String = "", Optional ByVal auto155 As Boolean = False) As UP2013Module.ModuleDLL.gRes
         Dim nTest As Integer
@@ -519,13 +519,13 @@ Partial Friend Class ClassFlash
         ' ReDim discards whatever the caller passed in dat. The buffer always comes back with 512
         ' bytes.
         ReDim dat(511)
-        Res = 1
+        Res = gRes.OK
 
         ' Up to six attempts. A failed write or read returns at once with its code in rev. Only a
         ' readback mismatch is retried.
         For nTest = 0 To 5
             Res = Access.EmmcWriteExtCsd(a, v)
-            If Res <> 1 Then
+            If Res <> gRes.OK Then
                 rev = "[EWEC" & AddPreString(d, "0", 3) & "]!" & Hex(v) & "," & Res.ToString & "," & CStr(nTest)
                 Return Res
             End If
@@ -533,7 +533,7 @@ Partial Friend Class ClassFlash
             ' Waits 30 ms between the write and the readback.
             Thread.Sleep(30)
             Res = Access.EmmcReadExtCsd(d, dat)
-            If Res <> 1 Then
+            If Res <> gRes.OK Then
                 rev = "[EREC" & AddPreString(d, "0", 3) & "]!" & Hex(v) & "," & Res.ToString & "," & CStr(nTest)
                 Return Res
             End If

@@ -162,7 +162,7 @@ Partial Friend Class ClassFlash
     Friend Function StartProgram(ByVal libNo As Integer, ByVal checkTouchMaster As Boolean) As Boolean
         Report2.TotalTimes = My.Computer.Clock.TickCount
         Report2.Oper = "StartProgram"
-        ResAllByMd(11)
+        ResAllByMd(ModuleDLL.gRes.r11_Nothing)
         Report()
         OkPending = False
         mCancel = False
@@ -254,9 +254,9 @@ Partial Friend Class ClassFlash
         If isCancel(res, "ECM003") Then
             Return False
         End If
-        ' Only a result of exactly 1 counts as a good reset. By this point DisplayOver has already
+        ' Only a result of exactly Ok counts as a good reset. By this point DisplayOver has already
         ' narrowed Md.
-        If res <> 1 Then
+        If res <> ModuleDLL.gRes.Ok Then
             Report2.Info = Lang("复位硬件错误", "Reset hardware error.")
             Report2.Log = Report2.Info
             Report2.Color = ModuleDLL.gColor.RedError
@@ -389,7 +389,7 @@ Partial Friend Class ClassFlash
             End If
             adno = adno & "#" & (i + 1).ToString & "="
             ' DS means the socket needs no programming and NT means no contact. The "re" prefix
-            ' marks the result of a retry run. Res(i) = 1 means passed.
+            ' marks the result of a retry run. Res(i) = r1_Pass means passed.
             If (Report2.MdNc And tmd) > 0 Then     '不需要对位
                 adno = adno & "DS"
             ElseIf (Report2.TouchOk And tmd) = 0 Then   '适配器是否接触
@@ -397,13 +397,13 @@ Partial Friend Class ClassFlash
             Else
                 '先检查适配器是否编程出错
                 If (Report2.RunByRetry And tmd) > 0 Then
-                    If Report2.Res(i) = 1 Then
+                    If Report2.Res(i) = ModuleDLL.gRes.r1_Pass Then
                         adno = adno & "reOK"
                     Else
                         adno = adno & "reNG"
                     End If
                 Else
-                    If Report2.Res(i) = 1 Then
+                    If Report2.Res(i) = ModuleDLL.gRes.r1_Pass Then
                         adno = adno & "OK"
                     Else
                         adno = adno & "NG"
@@ -474,9 +474,9 @@ Partial Friend Class ClassFlash
                 Dim t As Integer = 2 ^ i      '先检查适配器是否编程出错
                 If Report2.MdNc And t Then
                 ElseIf mMdErrorByCid And t Then
-                    Report2.Res(i) = 0
+                    Report2.Res(i) = ModuleDLL.gRes.r0_Fail
                 Else
-                    Report2.Res(i) = 1
+                    Report2.Res(i) = ModuleDLL.gRes.r1_Pass
                 End If
             Next
             Report2.Oper = "ErrorByCid"
@@ -488,9 +488,9 @@ Partial Friend Class ClassFlash
                 Dim t As Integer = 2 ^ i      '先检查适配器是否编程出错
                 If Report2.MdNc And t Then
                 ElseIf mMdErrorByOtp And t Then
-                    Report2.Res(i) = 0
+                    Report2.Res(i) = ModuleDLL.gRes.r0_Fail
                 Else
-                    Report2.Res(i) = 1
+                    Report2.Res(i) = ModuleDLL.gRes.r1_Pass
                 End If
             Next
             Report2.Oper = "ErrorByOtp"
@@ -502,9 +502,9 @@ Partial Friend Class ClassFlash
                 Dim t As Integer = 2 ^ i      '先检查适配器是否编程出错
                 If Report2.MdNc And t Then
                 ElseIf mMdErrorByBlank And t Then
-                    Report2.Res(i) = 0
+                    Report2.Res(i) = ModuleDLL.gRes.r0_Fail
                 Else
-                    Report2.Res(i) = 1
+                    Report2.Res(i) = ModuleDLL.gRes.r1_Pass
                 End If
             Next
             Report2.Oper = "ErrorByBlank"
@@ -526,7 +526,7 @@ Partial Friend Class ClassFlash
         ' handling below.
         If Report2.CommError Then
             Report2.Md = 0
-            ResAll(255)
+            ResAll(ModuleDLL.gRes.r255_All)
             Report2.Color = ModuleDLL.gColor.RedError
             Report()
             Dll.PowerOff()
@@ -543,7 +543,7 @@ Partial Friend Class ClassFlash
             Report2.ProgText = Report2.TipAll
             Report2.Info = "用户取消   (" & Now.ToString & ")"
             Report2.Log = "编程器主机" & Report2.AppId + 1 & " " & Report2.Info
-            ResAll(255)
+            ResAll(ModuleDLL.gRes.r255_All)
             Report2.Color = ModuleDLL.gColor.GreenStop
             Report()
             If Report2.RunByRetry > 0 Then
@@ -599,9 +599,9 @@ Partial Friend Class ClassFlash
                 If Report2.MdNc And tmd Then                   '不需要编程
                     Report2.Res(i) = 254 '0xFE
                 ElseIf Report2.Md And Report2.MdStart And tmd Then        '整个器件烧录成功 
-                    Report2.Res(i) = 1
+                    Report2.Res(i) = ModuleDLL.gRes.r1_Pass
                 Else
-                    Report2.Res(i) = 0
+                    Report2.Res(i) = ModuleDLL.gRes.r0_Fail
                 End If
             Next
 
@@ -671,7 +671,7 @@ Partial Friend Class ClassFlash
             ' Md is set to smd after every try, so after the loop Md equals smd whatever the tries
             ' returned.
             Report2.Md = smd
-            If res <> 1 Then
+            If res <> ModuleDLL.gRes.Ok Then
                 Thread.Sleep(100)
             Else
                 Exit For
