@@ -494,20 +494,20 @@ Partial Friend Class ClassFlash
 
             If Not eMmcSelectArea(0, Report2.Md) Then Return False
 
-            Dim qrd As Integer
+            Dim tmd As Integer
             Dim cec(511) As Byte
 
             For i As Integer = 0 To mDev.Md - 1
-                qrd = 2 ^ i
-                If (Report2.Md And qrd) = 0 Then Continue For
+                tmd = 2 ^ i
+                If (Report2.Md And tmd) = 0 Then Continue For
 
-                Dll.EmmcSetMd(qrd)
-                u = Dll.EmmcReadExtCsd(qrd, cec)
+                Dll.EmmcSetMd(tmd)
+                u = Dll.EmmcReadExtCsd(tmd, cec)
                 If isCancel(u, "ECM041") Then Return False
 
                 If u <> gRes.Correct Then
-                    Report2.Md = Report2.Md And (255 - qrd)
-                    ReportError(i, "", "查空错误 EXT_CSD Register" & CalcAdNo(qrd) & ", ReadId error [EV02].")
+                    Report2.Md = Report2.Md And (255 - tmd)
+                    ReportError(i, "", "查空错误 EXT_CSD Register" & CalcAdNo(tmd) & ", ReadId error [EV02].")
                     Continue For
                 End If
 
@@ -525,8 +525,8 @@ Partial Friend Class ClassFlash
                 End If
 
                 If Not qc0 Then
-                    Report2.Md = Report2.Md And (255 - qrd)
-                    ReportError(i, "", "查空错误 EXT_CSD Register" & CalcAdNo(qrd) & _
+                    Report2.Md = Report2.Md And (255 - tmd)
+                    ReportError(i, "", "查空错误 EXT_CSD Register" & CalcAdNo(tmd) & _
                                 ", EXT_CSD[" & qr.ToString & "] " & Hex00(cec(qr)) & "h")
                 End If
             Next

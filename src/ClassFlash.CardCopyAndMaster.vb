@@ -371,17 +371,17 @@ Partial Class ClassFlash
 
             If area = 0 Then
                 completeSize = CInt(completeSize \ &H100000)
-                Dim tz As String = "编程完成" & mAreaName(area) & ", 全空数据(00H)共:" & completeSize.ToString & "MB"
+                Dim info As String = "编程完成" & mAreaName(area) & ", 全空数据(00H)共:" & completeSize.ToString & "MB"
                 If VerifyNow Then
                     VerifySize = CInt(VerifySize \ &H100000)
                     ' For example, 4096 MB over 60 s in total with 12 s spent verifying gives 4096
                     ' / 48 = 85.33 MB/s programming speed.
-                    tz &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times - verifyTime) / 1000), "#0.00") & "MB/s"
-                    tz &= ", 校验速率:" & Format(VerifySize / (verifyTime / 1000), "#0.00") & "MB/s"
+                    info &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times - verifyTime) / 1000), "#0.00") & "MB/s"
+                    info &= ", 校验速率:" & Format(VerifySize / (verifyTime / 1000), "#0.00") & "MB/s"
                 Else
-                    tz &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
+                    info &= ", 编程速率:" & Format(completeSize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
                 End If
-                ReportSuccess("编程完成", tz)
+                ReportSuccess("编程完成", info)
             Else
                 ReportSuccess("", "编程完成" & mAreaName(area))
             End If
@@ -510,9 +510,9 @@ Partial Class ClassFlash
 
             If area = 0 Then
                 VerifySize = CInt(VerifySize \ &H100000)
-                Dim tz As String = "校验完成" & mAreaName(area) & ",  校验全空数据(00H)共:" & VerifySize.ToString & "MB"
-                tz &= ", 校验速率:" & Format(VerifySize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
-                ReportSuccess("校验完成", tz)
+                Dim info As String = "校验完成" & mAreaName(area) & ",  校验全空数据(00H)共:" & VerifySize.ToString & "MB"
+                info &= ", 校验速率:" & Format(VerifySize / ((My.Computer.Clock.TickCount - Report2.Times) / 1000), "#0.00") & "MB/s"
+                ReportSuccess("校验完成", info)
             Else
                 ReportSuccess("", "校验完成" & mAreaName(area))
             End If

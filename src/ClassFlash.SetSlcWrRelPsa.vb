@@ -440,12 +440,12 @@ Partial Class ClassFlash
                     psa(i) = _extCsd(id * 512 + 18 + i)
                 Next
             Else
-                Dim oo As Long
-                oo = mAppIni.SetPsaSize \ 512
-                psa(0) = oo And &HFF
-                psa(1) = oo >> 8 And &HFF
-                psa(2) = oo >> 16 And &HFF
-                psa(3) = oo >> 24 And &HFF
+                Dim sectors As Long
+                sectors = mAppIni.SetPsaSize \ 512
+                psa(0) = sectors And &HFF
+                psa(1) = sectors >> 8 And &HFF
+                psa(2) = sectors >> 16 And &HFF
+                psa(3) = sectors >> 24 And &HFF
             End If
 
             For i = 0 To 3
@@ -574,12 +574,12 @@ Partial Class ClassFlash
                     psa1(i) = _extCsd(id * 512 + 18 + i)
                 Next
             Else
-                Dim oo As Long
-                oo = mAppIni.SetPsaSize \ 512
-                psa1(0) = oo And &HFF
-                psa1(1) = oo >> 8 And &HFF
-                psa1(2) = oo >> 16 And &HFF
-                psa1(3) = oo >> 24 And &HFF
+                Dim sectors As Long
+                sectors = mAppIni.SetPsaSize \ 512
+                psa1(0) = sectors And &HFF
+                psa1(1) = sectors >> 8 And &HFF
+                psa1(2) = sectors >> 16 And &HFF
+                psa1(3) = sectors >> 24 And &HFF
             End If
 
             ' After a failed write, i names the failing byte (0..3 for [22]..[25]) and is reported

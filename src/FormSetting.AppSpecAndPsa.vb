@@ -467,9 +467,9 @@ Partial Public Class FormSetting
         If mBusy Then Exit Sub
         mBusy = True
         If InStr(mAppName, "eMMC_GPP_FAC") > 0 Then
-            Dim mmm As String
-            mmm = "此算法必选该项" & "【" & chkSetEcsd143154GppSize.Text & "】"
-            Msg(mmm, "警告！")
+            Dim mInfo As String
+            mInfo = "此算法必选该项" & "【" & chkSetEcsd143154GppSize.Text & "】"
+            Msg(mInfo, "警告！")
             chkSetEcsd143154GppSize.Checked = True
         End If
         mBusy = False

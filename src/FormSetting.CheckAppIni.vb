@@ -242,7 +242,7 @@ Partial Public Class FormSetting
             Else
                 mForm.Lock = False
             End If
-            ' 32 slots exceed the most rows this method can add: 2 boot rows, 7 from int1, 1 for
+            ' 32 slots exceed the most rows this method can add: 2 boot rows, 7 from regNumbers, 1 for
             ' 167, 1 for 155, 2 for 140 and 1 for zero data, 14 in all. The arrays are trimmed to
             ' j+1 before display.
             Dim blnChk(31) As Boolean, ss11(31), ss12(31) As String
@@ -252,35 +252,35 @@ Partial Public Class FormSetting
             blnChk(1) = mAppIni.SetExtCsd(177)
             ss11(1) = "EXT_CSD[177] = " & Hex00(bytBuf(177))
             ss12(1) = "BOOT分区启动的总线宽度，必须设置，否则可能导致不开机"
-            ' int1 and ss21 are paired by index, so a new register must go into both at the same
+            ' regNumbers and regNames are paired by index, so a new register must go into both at the same
             ' position. The loop below only walks 62 to 178, so a register number outside that
             ' range would never be listed.
-            Dim int1() As Integer = {62, 162, 163, 169, 171, 173, 178}
-            Dim ss21() As String = {"USE_NATIVE_SECTOR", "RST_n_FUNCTION", "BKOPS_EN", "FW_CONFIG", _
+            Dim regNumbers() As Integer = {62, 162, 163, 169, 171, 173, 178}
+            Dim regNames() As String = {"USE_NATIVE_SECTOR", "RST_n_FUNCTION", "BKOPS_EN", "FW_CONFIG", _
                             "USER_WP", "BOOT_WP", "BOOT_CONFIG_PROT"}
             Dim j As Integer = 2                       '实际写入项
             ' Rows come out in ascending register order because i walks upward. The inner loop
-            ' leaves k equal to int1.Length when i is not in the list.
+            ' leaves k equal to regNumbers.Length when i is not in the list.
             For i = 62 To 178
-                For k = 0 To int1.Length - 1
-                    If int1(k) = i Then
+                For k = 0 To regNumbers.Length - 1
+                    If regNumbers(k) = i Then
                         Exit For
                     End If
                 Next
-                If k < int1.Length Then
+                If k < regNumbers.Length Then
                     If mAppIni.SetExtCsd(i) = True Then
                         blnChk(j) = True
-                        ss11(j) = "EXT_CSD[" & int1(k).ToString & "] = " & Hex00(bytBuf(i))
+                        ss11(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
                         ' Bit 0 is tested before bit 1, so when bit 0 is set the bit 1 note is not
                         ' shown. When neither bit is set, the note for 163 stays empty.
                         If i = 163 Then
                             If (bytBuf(163) And &H1) > 0 Then
-                                ss12(j) = ss21(k) & "，该寄存器Bit[0]为OTP一次性写入，请慎重选择与核对确认"
+                                ss12(j) = regNames(k) & "，该寄存器Bit[0]为OTP一次性写入，请慎重选择与核对确认"
                             ElseIf (bytBuf(163) And &H2) > 0 Then
-                                ss12(j) = ss21(k) & "，该寄存器Bit[1]只支持eMMC v5.1，请慎重选择与核对确认"
+                                ss12(j) = regNames(k) & "，该寄存器Bit[1]只支持eMMC v5.1，请慎重选择与核对确认"
                             End If
                         Else
-                            ss12(j) = ss21(k) & "，该寄存器为OTP一次性写入，请慎重选择与核对确认"
+                            ss12(j) = regNames(k) & "，该寄存器为OTP一次性写入，请慎重选择与核对确认"
                         End If
                         j = j + 1
                     Else
@@ -288,8 +288,8 @@ Partial Public Class FormSetting
                         ' a non-zero value. Zero registers add no row.
                         If bytBuf(i) > 0 Then
                             blnChk(j) = False
-                            ss11(j) = "EXT_CSD[" & int1(k).ToString & "] = " & Hex00(bytBuf(i))
-                            ss12(j) = ss21(k) & "，缓冲区有数据" & strBufChk & "，但没有选择该寄存器有效，如果确定数据来源正确，可以选择（注意该寄存器为OTP一次性写入！）"
+                            ss11(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
+                            ss12(j) = regNames(k) & "，缓冲区有数据" & strBufChk & "，但没有选择该寄存器有效，如果确定数据来源正确，可以选择（注意该寄存器为OTP一次性写入！）"
                             j = j + 1
                         End If
                     End If

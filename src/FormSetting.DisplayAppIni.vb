@@ -601,37 +601,37 @@ Partial Public Class FormSetting
                 End If
 
                 Dim s1 As Long = 0
-                Dim sXX1 As Long = 0
-                Dim sXX2(3) As Long
-                Dim sXX3 As String = ""
+                Dim s3 As Long = 0
+                Dim dataSize(3) As Long
+                Dim sumAll As String = ""
                 If mOpt.ImageName <> "" Then 'UPDATE V3.0.255
                     s1 = 1
-                    sXX1 = 1
+                    s3 = 1
                 Else
                     If Not IsNothing(mOpt.FileName) Then
                         If mOpt.FileName(0) <> "" Then s1 = 1
                     End If
                 End If
                 ' s1 starts as a flag: it is 1 when an image or a first file name is open. When
-                ' the partition file parses, s1 becomes sXX2(2) \ 2048 and sXX1 becomes sXX2(3) \
+                ' the partition file parses, s1 becomes dataSize(2) \ 2048 and s3 becomes dataSize(3) \
                 ' 2048, truncating; for example 5000 gives 2. Otherwise the boxes show the flag
                 ' values: 1 and 1 with an image, 1 and 0 with only a file, 0 and 0 with neither.
                 If s1 = 1 Then
                     Dim fn1 As String = gcBasePath + "\Buf\Buffer0.par" 'UPDATE V3.0.255
                     Dim s2 As String = ""
-                    If GetUserDataSizeByCalcPar(fn1, sXX2, sXX3, s2) = True Then 'UPDATE V3.0.255
-                        s1 = sXX2(2) \ 2048
-                        sXX1 = sXX2(3) \ 2048
+                    If GetUserDataSizeByCalcPar(fn1, dataSize, sumAll, s2) = True Then 'UPDATE V3.0.255
+                        s1 = dataSize(2) \ 2048
+                        s3 = dataSize(3) \ 2048
                     End If
 
                 End If
                 TextBoxSetPsaMaxSize1.Text = s1.ToString
-                ' When no parse was attempted, sXX2 is still all zero and sXX3 is empty, so the
+                ' When no parse was attempted, dataSize is still all zero and sumAll is empty, so the
                 ' tooltip reads 0-0=0.
-                ToolTip1.SetToolTip(TextBoxSetPsaMaxSize1, "USER SIZE Info: " & Hex(sXX2(0)) & "-" & Hex(sXX2(1)) & "=" & Hex(sXX2(2)) & "(*200h), sum=" & sXX3)
+                ToolTip1.SetToolTip(TextBoxSetPsaMaxSize1, "USER SIZE Info: " & Hex(dataSize(0)) & "-" & Hex(dataSize(1)) & "=" & Hex(dataSize(2)) & "(*200h), sum=" & sumAll)
                 TextBoxSetPsaMaxSize22Len4.Text = AddPreString(mAppIni.SetPsaMaxSize2, "0", 8)
                 TextBoxSetPsaMaxSize22Len4.Enabled = rdbSetPsaSize2.Checked
-                TextBoxSetPsaMaxSize3.Text = sXX1.ToString
+                TextBoxSetPsaMaxSize3.Text = s3.ToString
                 CheckBoxResetPsaNotNormal.Checked = mAppIni.ResetPsaNotNormal
             Else
                 '新方案

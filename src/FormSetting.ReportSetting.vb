@@ -462,9 +462,9 @@ Partial Public Class FormSetting
         ' Declining clears the box while mBusy is held, so no second prompt appears.
         If CheckBoxStopByCId.Checked Then
             mBusy = True
-            Dim mInfo11 As String
-            mInfo11 = "功能选项【" & CheckBoxStopByCId.Text & "】为量产烧录设置，用于防止同一个芯片重复连续烧录操作。"
-            If Msg(mInfo11 & vbCrLf, "是否继续？") = False Then
+            Dim mInfo As String
+            mInfo = "功能选项【" & CheckBoxStopByCId.Text & "】为量产烧录设置，用于防止同一个芯片重复连续烧录操作。"
+            If Msg(mInfo & vbCrLf, "是否继续？") = False Then
                 CheckBoxStopByCId.Checked = False
                 mBusy = False
                 Exit Sub
@@ -478,17 +478,17 @@ Partial Public Class FormSetting
 
         If chkStopEcsd157.Checked Then
             mBusy = True
-            Dim mInfo11 As String
+            Dim mInfo As String
             ' Only a Hex00 result of 000000 adds the re-entry request to the prompt. The box still
             ' stays checked if the user continues.
             Dim mValue = Hex00(cmbStopEcsd157Len3.Text, 6, False)
             If mValue = "000000" Then
-                mInfo11 = "设置筛选值 " & chkStopEcsd157.Text & cmbStopEcsd157Len3.Text & "，当芯片的OTP寄存器值不符设置值终止操作"
-                mInfo11 &= "不能输入设置值=000000，请重新输入有效的筛选值与确认"
+                mInfo = "设置筛选值 " & chkStopEcsd157.Text & cmbStopEcsd157Len3.Text & "，当芯片的OTP寄存器值不符设置值终止操作"
+                mInfo &= "不能输入设置值=000000，请重新输入有效的筛选值与确认"
             Else
-                mInfo11 = "设置筛选值 " & chkStopEcsd157.Text & cmbStopEcsd157Len3.Text & "，当芯片的OTP寄存器值不符设置值终止操作"
+                mInfo = "设置筛选值 " & chkStopEcsd157.Text & cmbStopEcsd157Len3.Text & "，当芯片的OTP寄存器值不符设置值终止操作"
             End If
-            If Msg(mInfo11 & vbCrLf, "是否继续？") = False Then
+            If Msg(mInfo & vbCrLf, "是否继续？") = False Then
                 chkStopEcsd157.Checked = False
                 mBusy = False
                 Exit Sub
