@@ -167,7 +167,7 @@ Partial Friend Class ClassFlash
         res = Dll.EmmcBusMode(False, 8, adSet)
         If res <> UP2013Module.ModuleDLL.gRes.OK Then Return False
         '判断高速模式
-        If mAppIni.ProgramMode <> 0 And mAppIni.SelectArea(0) = True And (mAppIni.ProgramSpeed > 0 Or mAppIni.ProgramSpeedOnce > 0) And mCanHighSpeed = True Then
+        If mAppIni.ProgramMode <> ModuleApp.gProgramMode.Normal And mAppIni.SelectArea(0) = True And (mAppIni.ProgramSpeed > 0 Or mAppIni.ProgramSpeedOnce > 0) And mCanHighSpeed = True Then
             res = Dll.EmmcSetSpeed(2, adSet) '高速
         Else
             res = Dll.EmmcSetSpeed(1, adSet) '普速

@@ -245,13 +245,13 @@ Partial Public Class FormSetting
             ' 32 slots exceed the most rows this method can add: 2 boot rows, 7 from regNumbers, 1 for
             ' 167, 1 for 155, 2 for 140 and 1 for zero data, 14 in all. The arrays are trimmed to
             ' j+1 before display.
-            Dim blnChk(31) As Boolean, ss11(31), ss12(31) As String
+            Dim blnChk(31) As Boolean, names(31), notes(31) As String
             blnChk(0) = mAppIni.SetExtCsd(179)
-            ss11(0) = "EXT_CSD[179] = " & Hex00(bytBuf(179))
-            ss12(0) = "启动分区寄存器，选择USER/BOOT启动，必须设置，否则可能导致不开机"
+            names(0) = "EXT_CSD[179] = " & Hex00(bytBuf(179))
+            notes(0) = "启动分区寄存器，选择USER/BOOT启动，必须设置，否则可能导致不开机"
             blnChk(1) = mAppIni.SetExtCsd(177)
-            ss11(1) = "EXT_CSD[177] = " & Hex00(bytBuf(177))
-            ss12(1) = "BOOT分区启动的总线宽度，必须设置，否则可能导致不开机"
+            names(1) = "EXT_CSD[177] = " & Hex00(bytBuf(177))
+            notes(1) = "BOOT分区启动的总线宽度，必须设置，否则可能导致不开机"
             ' regNumbers and regNames are paired by index, so a new register must go into both at the same
             ' position. The loop below only walks 62 to 178, so a register number outside that
             ' range would never be listed.
@@ -270,17 +270,17 @@ Partial Public Class FormSetting
                 If k < regNumbers.Length Then
                     If mAppIni.SetExtCsd(i) = True Then
                         blnChk(j) = True
-                        ss11(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
+                        names(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
                         ' Bit 0 is tested before bit 1, so when bit 0 is set the bit 1 note is not
                         ' shown. When neither bit is set, the note for 163 stays empty.
                         If i = 163 Then
                             If (bytBuf(163) And &H1) > 0 Then
-                                ss12(j) = regNames(k) & "，该寄存器Bit[0]为OTP一次性写入，请慎重选择与核对确认"
+                                notes(j) = regNames(k) & "，该寄存器Bit[0]为OTP一次性写入，请慎重选择与核对确认"
                             ElseIf (bytBuf(163) And &H2) > 0 Then
-                                ss12(j) = regNames(k) & "，该寄存器Bit[1]只支持eMMC v5.1，请慎重选择与核对确认"
+                                notes(j) = regNames(k) & "，该寄存器Bit[1]只支持eMMC v5.1，请慎重选择与核对确认"
                             End If
                         Else
-                            ss12(j) = regNames(k) & "，该寄存器为OTP一次性写入，请慎重选择与核对确认"
+                            notes(j) = regNames(k) & "，该寄存器为OTP一次性写入，请慎重选择与核对确认"
                         End If
                         j = j + 1
                     Else
@@ -288,8 +288,8 @@ Partial Public Class FormSetting
                         ' a non-zero value. Zero registers add no row.
                         If bytBuf(i) > 0 Then
                             blnChk(j) = False
-                            ss11(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
-                            ss12(j) = regNames(k) & "，缓冲区有数据" & strBufChk & "，但没有选择该寄存器有效，如果确定数据来源正确，可以选择（注意该寄存器为OTP一次性写入！）"
+                            names(j) = "EXT_CSD[" & regNumbers(k).ToString & "] = " & Hex00(bytBuf(i))
+                            notes(j) = regNames(k) & "，缓冲区有数据" & strBufChk & "，但没有选择该寄存器有效，如果确定数据来源正确，可以选择（注意该寄存器为OTP一次性写入！）"
                             j = j + 1
                         End If
                     End If
@@ -297,37 +297,37 @@ Partial Public Class FormSetting
             Next
             If mAppIni.SetWrRel = True Or mAppIni.SetExtCsd(167) = True Then
                 blnChk(j) = True
-                ss11(j) = chkSetEcsd167.Text
-                ss12(j) = "选择了设置分区属性可靠性写入功能(EXT_CSD[167]=0x1F)，请根据烧录方案要求慎重选择与确认"
+                names(j) = chkSetEcsd167.Text
+                notes(j) = "选择了设置分区属性可靠性写入功能(EXT_CSD[167]=0x1F)，请根据烧录方案要求慎重选择与确认"
                 j = j + 1
             Else
                 ' Only the exact value 0x1F raises this hint. Any other non-zero value of 167 adds
                 ' no row.
                 If bytBuf(167) = &H1F Then
                     blnChk(j) = False
-                    ss11(j) = chkSetEcsd167.Text
-                    ss12(j) = "发现缓冲区数据" & strBufChk & "设置了可靠性写功能，如果确保数据来源正确，可以选择。目前大部分厂商的芯片出厂默认已经开启了可靠性写功能(EXT_CSD[167]=0x1F)，有些芯片则可酌情进行选择"
+                    names(j) = chkSetEcsd167.Text
+                    notes(j) = "发现缓冲区数据" & strBufChk & "设置了可靠性写功能，如果确保数据来源正确，可以选择。目前大部分厂商的芯片出厂默认已经开启了可靠性写功能(EXT_CSD[167]=0x1F)，有些芯片则可酌情进行选择"
                     j = j + 1
                 End If
             End If
             '
-            ss11(j) = chkSetEcsd155.Text
+            names(j) = chkSetEcsd155.Text
             ' The 155 row is always added, checked or not, so the summary always shows the
             ' partition lock state.
             If mAppIni.Set155 = True Or mAppIni.SetExtCsd(155) = True Then
                 blnChk(j) = True
-                ss12(j) = "用户已选择了"
+                notes(j) = "用户已选择了"
             Else
                 blnChk(j) = False
-                ss12(j) = "用户没有选择"
+                notes(j) = "用户没有选择"
             End If
-            ss12(j) += "强制设置分区锁定功能！该位为OTP一次性写入，写入后不能修改所有分区容量；由于部分芯片特性，该值可能不可以设置 (EXT_CSD[155]=0x01)，但不影响芯片正常功能，建议不勾选，或者根据方案核对是否勾选"
+            notes(j) += "强制设置分区锁定功能！该位为OTP一次性写入，写入后不能修改所有分区容量；由于部分芯片特性，该值可能不可以设置 (EXT_CSD[155]=0x01)，但不影响芯片正常功能，建议不勾选，或者根据方案核对是否勾选"
             j = j + 1
             '
             If mAppIni.SetSlc = True Then
                 blnChk(j) = True
-                ss11(j) = chkSetEcsd140.Text
-                ss12(j) = "已经选择[" & chkSetEcsd140.Text & " = " & txtSetExtCsd140Len3.Text & " = " & txtSetExtCsd140Len3.Text & "]！将按此设置值一次性设置 USER Area 为 SLC Mode."
+                names(j) = chkSetEcsd140.Text
+                notes(j) = "已经选择[" & chkSetEcsd140.Text & " = " & txtSetExtCsd140Len3.Text & " = " & txtSetExtCsd140Len3.Text & "]！将按此设置值一次性设置 USER Area 为 SLC Mode."
                 j = j + 1
             End If
             i = 136
@@ -338,25 +338,25 @@ Partial Public Class FormSetting
             Loop
             If i < 143 Then
                 blnChk(j) = False
-                ss11(j) = chkSetEcsd140.Text
-                ss12(j) = "发现缓冲区数据" & strBufChk & "设置了用户区SLC功能，如果确保数据来源正确，可以选择；该功能会导致用户区容量减少，请慎重选择与核对确认"
+                names(j) = chkSetEcsd140.Text
+                notes(j) = "发现缓冲区数据" & strBufChk & "设置了用户区SLC功能，如果确保数据来源正确，可以选择；该功能会导致用户区容量减少，请慎重选择与核对确认"
                 j = j + 1
             End If
             If (InStr(mShowType, "Setting") > 0) Or (InStr(mShowType, "Mass") > 0) Or (InStr(mShowType, "Auto") > 0) Then
                 If CheckBoxProgramDataZero.Checked = True Then
                     blnChk(j) = True
-                    ss11(j) = CheckBoxProgramDataZero.Text
-                    ss12(j) = "已经选择[" & CheckBoxProgramDataZero.Text & "]!按[" & ComboBoxProgramDataZeroSize.Text & "]烧写到芯片USER Area, BOOT1-2 Partition烧写全00H，并设置 EXT_CSD 179/177 = 00h。此选项优先处理。"
+                    names(j) = CheckBoxProgramDataZero.Text
+                    notes(j) = "已经选择[" & CheckBoxProgramDataZero.Text & "]!按[" & ComboBoxProgramDataZeroSize.Text & "]烧写到芯片USER Area, BOOT1-2 Partition烧写全00H，并设置 EXT_CSD 179/177 = 00h。此选项优先处理。"
                     j = j + 1
                 End If
             End If
             '
             j = j - 1
             Beep()
-            ReDim Preserve blnChk(j), ss11(j), ss12(j)
+            ReDim Preserve blnChk(j), names(j), notes(j)
             mForm.Checks = blnChk
-            mForm.Names = ss11
-            mForm.Notes = ss12
+            mForm.Names = names
+            mForm.Notes = notes
             mForm.Text = " 算法警告！"
             mForm.Info = ss1 & vbCrLf & "    下面为算法寄存器与特定参数的汇总，尤其要注意OTP*寄存器的设置情况，如果发现设置值有误，需要回到算法设置界面进行重新设置！"
             mForm.Lock = True
@@ -377,7 +377,7 @@ Partial Public Class FormSetting
                     End If
                     mRep.Info = ss1 + "算法寄存器汇总：" & vbCrLf
                     For i = 0 To j
-                        mRep.Info += "    选择=" & blnChk(i) & ", 名称=" & ss11(i) & ", 说明=" & ss12(i) & vbCrLf
+                        mRep.Info += "    选择=" & blnChk(i) & ", 名称=" & names(i) & ", 说明=" & notes(i) & vbCrLf
                     Next
                     mRep.Oper = "Nornal"
                     ' Drops the final vbCrLf. The loop always adds at least the 155 row, so Info
