@@ -32,9 +32,9 @@ Partial Friend Class ClassFlash
         Dim chip As Integer
         Dim card(4) As Byte
         res = Dll.PowerOnCard(chip, card)
-        If IsCancel(res, "ECM015") Then Return mCancel
+        If isCancel(res, "ECM015") Then Return mCancel
         res = Dll.dlOne(0)
-        If IsCancel(res, "ECM016") Then Return mCancel
+        If isCancel(res, "ECM016") Then Return mCancel
         If res <> gRes.OK Then
             ReportError("检查错误", "检查母片错误(EFM901)")
             Report2.Md = 0
@@ -43,7 +43,7 @@ Partial Friend Class ClassFlash
         End If
 
         res = Dll.ResetHard()
-        If IsCancel(res, "ECM017") Then Return mCancel
+        If isCancel(res, "ECM017") Then Return mCancel
 
         Dim mlc As Boolean
 
@@ -262,7 +262,7 @@ Partial Friend Class ClassFlash
             Next
             '
             res = Dll.dlOne(1)
-            If IsCancel(res, "ECM018") Then Return False
+            If isCancel(res, "ECM018") Then Return False
 
             ' CopyMode is on only while the user area is scanned.
             Dll.CopyMode = True
@@ -284,7 +284,7 @@ Partial Friend Class ClassFlash
                         ok = EmmcReadArea(8, i, mDataSize(i))
                     End If
                 End If
-                If IsCancel(gRes.OK, "ECM019") Then Return False
+                If isCancel(gRes.OK, "ECM019") Then Return False
                 If Not ok Then
                     ReportError("分析母片错误", "分析母片错误(ESM04)")
                     Return False
@@ -294,7 +294,7 @@ Partial Friend Class ClassFlash
             ok = CalcPar(Part, mAppIni.SelectAreaOnce)
             For i As Integer = 2 To 3
                 If ok Then ok = EmmcVerifyArea(True, i, 0, Part.ParAddrChip.GetLength(1) - 1, False, True)
-                If IsCancel(gRes.OK, "ECM020") Then Return False
+                If isCancel(gRes.OK, "ECM020") Then Return False
                 If Not ok Then
                     ReportError("分析母片错误", "分析母片错误(ESM05)")
                     Return False
@@ -363,7 +363,7 @@ Partial Friend Class ClassFlash
             '
             mBusy = True
             res = Dll.SetTimeout(mOpt.PulseNand, mOpt.TimeOutNand, 10000)
-            If IsCancel(res) Then Return False
+            If isCancel(res) Then Return False
 
             '如果用户区大小及内容
             SelectChipAreaSize(True, 8, 0, areaSize)
@@ -412,7 +412,7 @@ Partial Friend Class ClassFlash
                     filesize = areaSize - start
                 End If
                 res = Dll.EmmcFastBlank(start, filesize, mPageSize, mlc, 256, Report2.Rmd, skipLen)
-                If IsCancel(res, "ECM021") Then Return False
+                If isCancel(res, "ECM021") Then Return False
                 DisplayOver(skipLen)
                 If res <> gRes.OK Then '查空错误
                     ReportError("分析母片错误", "分析母片错误(ESM04), 在 " & mAreaName(0))
@@ -570,7 +570,7 @@ Partial Friend Class ClassFlash
 
         res = Dll.EmmcFastBlank(addr, mBlockSizeNormal, mDev.SizeNandPage(0), 0, smd, rmd, skipAlt)
 
-        If IsCancel(res, "ECM022") Then Return False
+        If isCancel(res, "ECM022") Then Return False
         Return True
     End Function
 
@@ -655,7 +655,7 @@ Partial Friend Class ClassFlash
             '
             Dim res As gRes
             res = Dll.SetTimeout(mOpt.PulseNand, mOpt.TimeOutNand, 10000)
-            If IsCancel(res) Then Return False
+            If isCancel(res) Then Return False
 
             If Not eMmcSelectArea(area, Report2.Md) Then Return False
 
@@ -665,7 +665,7 @@ Partial Friend Class ClassFlash
             For start As Long = 0 To blankSize Step filesize
                 If start + filesize > blankSize Then filesize = CInt(blankSize - start + 1)
                 res = Dll.EmmcFastBlank(start, filesize, filepage, fp1, Report2.Md, Report2.Rmd, blankMd)
-                If IsCancel(res, "ECM023") Then Return False
+                If isCancel(res, "ECM023") Then Return False
                 DisplayOver(blankMd)
                 If Not ReportByMd(area, start, res, "查空", "") Then Return False
 

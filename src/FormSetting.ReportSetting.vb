@@ -519,9 +519,9 @@ Partial Public Class FormSetting
     End Sub
 
     Private Sub cmbSetEcsd_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbSetEcsd136.KeyPress, cmbSetEcsd137.KeyPress, cmbSetEcsd138.KeyPress, cmbSetEcsd139.KeyPress, cmbSetEcsd140.KeyPress, cmbSetEcsd141.KeyPress, cmbSetEcsd142.KeyPress
-        ' Typed characters pass GetKeyCharHEX and are upper-cased. This applies only to the
+        ' Typed characters pass GetKeyCharHex and are upper-cased. This applies only to the
         ' 136–142 combos listed.
-        e.KeyChar = UCase(GetKeyCharHEX(e.KeyChar))
+        e.KeyChar = UCase(GetKeyCharHex(e.KeyChar))
     End Sub
 
     Private Sub cmbSetEcsd_Leave(sender As Object, e As EventArgs) Handles cmbSetEcsd136.Leave, cmbSetEcsd137.Leave, cmbSetEcsd138.Leave, cmbSetEcsd139.Leave, cmbSetEcsd140.Leave, cmbSetEcsd141.Leave, cmbSetEcsd142.Leave
